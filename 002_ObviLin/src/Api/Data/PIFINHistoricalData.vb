@@ -12,7 +12,7 @@ Namespace Api.Data
             _parameterList = parameterList
         End Sub
 
-        Public ReadOnly Property TickerName() As String Implements IData.TickerName
+        Public ReadOnly Property TickerName() As String
             Get
                 ' The symbol is upper-cased on every read and kept as given. A symbol of Nothing
                 ' throws here on read, not in the constructor.

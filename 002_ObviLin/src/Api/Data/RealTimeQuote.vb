@@ -228,5 +228,39 @@ Namespace Api.Data
         End Property
 
 
+        ''' <summary>
+        ''' Reads one CSV line of the real-time answer (one line a symbol, quotes already stripped).
+        ''' The columns follow the order of the properties: Name, Last, Change, PercentChange,
+        ''' QuotekDate ("M/d/yyyy h:mmtt", e.g. 1/17/2014 4:00PM), Open, High, Low, Volume, Bid, Ask,
+        ''' PE, OneYearTargetPrice, FivtyTwoWeekRange, MarketCap, DaysRange, Eps, PreviousClose,
+        ''' FullName, Exchange. Numbers go through Utils.ToNumber; text columns are kept as they
+        ''' stand. A short line leaves the missing columns at their defaults.
+        ''' </summary>
+        Friend Sub Parse(ByVal line As String)
+            Dim v As String() = If(line, String.Empty).Split(","c)
+            Dim col = Function(i As Integer) If(i < v.Length, v(i).Trim(), Nothing)
+            nameValue = col(0)
+            lastValue = ToNumber(col(1))
+            If col(2) IsNot Nothing Then changeValue = col(2)
+            If col(3) IsNot Nothing Then percentChangeValue = col(3)
+            Dim quoteDate As DateTime
+            If DateTime.TryParseExact(col(4), "M/d/yyyy h:mmtt", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, quoteDate) Then quoteDateValue = quoteDate
+            openValue = ToNumber(col(5))
+            highValue = ToNumber(col(6))
+            lowValue = ToNumber(col(7))
+            volumeValue = ToNumber(col(8))
+            bidValue = ToNumber(col(9))
+            askValue = ToNumber(col(10))
+            peValue = ToNumber(col(11))
+            If col(12) IsNot Nothing Then oneYearTargetPriceValue = col(12)
+            If col(13) IsNot Nothing Then fiftyTwoWeekRangeValue = col(13)
+            If col(14) IsNot Nothing Then marketCapValue = col(14)
+            If col(15) IsNot Nothing Then daysRangeValue = col(15)
+            epsValue = ToNumber(col(16))
+            previousCloseValue = ToNumber(col(17))
+            If col(18) IsNot Nothing Then fullNameValue = col(18)
+            If col(19) IsNot Nothing Then exchangeValue = col(19)
+        End Sub
+
     End Class
 End Namespace

@@ -26,7 +26,7 @@ Namespace Api.Requests
         ''' </summary>
         Public Overrides Function GetRequestUrl() As String
             Dim url = New StringBuilder
-            url.Append(GoogleServer).Append("ichart.finance?s=").Append(SymbolName).Append("&g=").Append(periodicity).Append("&scale=on&a=").Append(Utils.QueryGoogleDate(startDate)).Append("&b=").Append(Utils.QueryGoogleDate(endDate)).Append("&z=461&p=1&ta=no")
+            url.Append(GoogleServer).Append("/ichart.finance?s=").Append(SymbolName).Append("&g=").Append(periodicity).Append("&scale=on&a=").Append(Utils.QueryGoogleDate(startDate)).Append("&b=").Append(Utils.QueryGoogleDate(endDate)).Append("&z=461&p=1&ta=no")
             Return url.ToString
         End Function
 
