@@ -6,6 +6,7 @@ Module Program
 
     Sub Main(args As String())
         Select Case If(args.Length > 0, args(0), "")
+            Case "quotes" : Quotes.Run(args)
             Case Else
                 Console.WriteLine("usage: ExampleHost <command> (see README)")
         End Select

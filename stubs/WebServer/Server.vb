@@ -41,7 +41,9 @@ Public Class Server
     ''' <summary>A route answers the requests it knows and gives Nothing for the others.</summary>
     Public Delegate Function Route(request As Request) As Response
 
-    Private ReadOnly Routes As Route() = {}
+    Private ReadOnly Routes As Route() = {
+        AddressOf HistoricalRoutes.Answer
+    }
 
     Private ReadOnly listener As TcpListener
     Public ReadOnly Property Root As String
