@@ -1,0 +1,103 @@
+Imports System.IO
+Imports System.Net
+Imports System.Threading
+Imports ObviLin.Api.Data
+Imports ObviLin.Api.Requests
+Imports ObviLin.Api.Responses
+Imports WebServer.HistoricalRoutes
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>Jobs O1-O4 through MainLoader, as a caller starts them, against the stand-in server.</summary>
+Public Class HistoricalJobsTests
+
+    Private Shared ReadOnly Server As WebServer.Server
+
+    Shared Sub New()
+        Server = New WebServer.Server(Path.GetTempPath())
+        WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", Server.Port)
+    End Sub
+
+    ''' <summary>Starts a job and gives the request OnRequestFinished hands back, with the Log then.</summary>
+    Private Shared Function Load(start As Action(Of MainLoader), ByRef log As List(Of LogInfo), Optional ByRef webError As WebException = Nothing) As IxdeliaRequest
+        Dim loader As New MainLoader
+        Dim finished As IxdeliaRequest = Nothing, caught As WebException = Nothing
+        Dim done As New ManualResetEvent(False)
+        AddHandler loader.OnRequestFinished, Sub(r)
+                                                 finished = r
+                                                 done.Set()
+                                             End Sub
+        AddHandler loader.OnRequestWebExceprion, Sub(ex, r) caught = ex
+        start(loader)
+        Assert.True(done.WaitOne(30000), "no OnRequestFinished")
+        log = loader.Manager.Log.GetLogQueue().Cast(Of LogInfo).ToList()
+        webError = caught
+        Return finished
+    End Function
+
+    Private Shared Sub AssertStartedAndFinished(log As List(Of LogInfo), symbol As String)
+        Assert.Equal(New Enums.LogEvent() {Enums.LogEvent.RequestStarted, Enums.LogEvent.RequetFinished}, log.Select(Function(l) l.LogEvent).ToArray())
+        Assert.All(log, Sub(l) Assert.Equal(symbol, l.TickerName))
+    End Sub
+
+    <Fact>
+    Public Sub YahooHistorical_GivesEachTradingDayAcrossTheMonthEnd()
+        Dim log As List(Of LogInfo) = Nothing
+        Dim request = Load(Sub(l) l.StartLoadYahooHistoricalData(#1/30/2014#, #2/4/2014#, "AAPL", "d"), log)
+
+        Dim rows = CType(request.Response, LoadYahooHistoricalDataResponse).HistoricalData.ParameterList
+        Assert.Equal({#1/30/2014#, #1/31/2014#, #2/3/2014#, #2/4/2014#}, rows.Select(Function(r) r.QuoteDate))
+        Assert.Equal(Close("AAPL", #2/3/2014#), rows(2).Close)
+        Assert.Equal(Open("AAPL", #2/3/2014#), rows(2).Open)
+        Assert.Equal(Volume("AAPL", #2/3/2014#), rows(2).Volume)
+        AssertStartedAndFinished(log, "AAPL")
+    End Sub
+
+    <Fact>
+    Public Sub GoogleHistorical_ReadsTheGoogleDatesAndPrices()
+        Dim log As List(Of LogInfo) = Nothing
+        Dim request = Load(Sub(l) l.StartLoadGoogleHistoricalData(#12/30/2013#, #1/2/2014#, "MSFT", "d"), log)
+
+        Dim data = CType(request.Response, LoadGoogleHistoricalDataResponse).HistoricalData
+        Assert.Equal("MSFT", data.TickerName)
+        Assert.Equal({#12/30/2013#, #12/31/2013#, #1/1/2014#, #1/2/2014#}, data.ParameterList.Select(Function(r) r.QuoteDate))
+        Assert.Equal(High("MSFT", #1/2/2014#), data.ParameterList(3).High)
+        Assert.Equal(Low("MSFT", #1/2/2014#), data.ParameterList(3).Low)
+        AssertStartedAndFinished(log, "MSFT")
+    End Sub
+
+    <Fact>
+    Public Sub YahooDividends_GivesTheDividendsBetweenTheDates()
+        Dim log As List(Of LogInfo) = Nothing
+        Dim request = Load(Sub(l) l.StartLoadYahooDividendsData("KO", #3/1/2013#, #12/31/2013#), log)
+
+        Dim dividends = CType(request.Response, LoadYahooDividendsDataResponse).YahooDividendData.Dividends
+        Assert.Equal({#5/15/2013#, #8/15/2013#, #11/15/2013#}, dividends.Select(Function(d) d.DividendDate))
+        Assert.Equal(Dividend("KO", #8/15/2013#), dividends(1).Dividend)
+        AssertStartedAndFinished(log, "KO")
+    End Sub
+
+    <Fact>
+    Public Sub PifinHistorical_ReadsTheTabSeparatedRows()
+        Dim log As List(Of LogInfo) = Nothing
+        Dim request = Load(Sub(l) l.StartLoadPifinHistoricalData("IBM", #7/3/2015#, #7/7/2015#), log)
+
+        Dim rows = CType(request.Response, LoadPIFINHistoricalDataResponse).PIFINHistoricalData.ParameterList.ToList()
+        Assert.Equal({#7/3/2015#, #7/6/2015#, #7/7/2015#}, rows.Select(Function(r) r.QuoteDate))
+        Assert.Equal(Close("IBM", #7/6/2015#), rows(1).Close)
+        Assert.Equal(Volume("IBM", #7/6/2015#) \ 10, rows(1).OpenInterest)
+        AssertStartedAndFinished(log, "IBM")
+    End Sub
+
+    <Fact>
+    Public Sub UnknownSymbol_IsAConnectionErrorInTheLog()
+        Dim log As List(Of LogInfo) = Nothing, webError As WebException = Nothing
+        Dim request = Load(Sub(l) l.StartLoadYahooHistoricalData(#1/2/2014#, #1/10/2014#, "NO_SUCH_SYMBOL", "d"), log, webError)
+
+        Assert.Equal(HttpStatusCode.NotFound, CType(webError.Response, HttpWebResponse).StatusCode)
+        Assert.Null(request.Response)
+        Assert.Equal(New Enums.LogEvent() {Enums.LogEvent.RequestStarted, Enums.LogEvent.ConnectionError, Enums.LogEvent.RequetFinished}, log.Select(Function(l) l.LogEvent).ToArray())
+    End Sub
+
+End Class
