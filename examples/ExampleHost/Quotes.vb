@@ -26,6 +26,10 @@ Module Quotes
                 If args.Length < 5 Then Usage() : Return
                 Historical(loader, job, args(2), ParseDate(args(3)), ParseDate(args(4)))
                 WaitFor(Finished)
+            Case "cboe", "options"
+                If args.Length < 3 Then Usage() : Return
+                If job = "cboe" Then loader.StartLoadCBOEOptionsData(args(2)) Else loader.StartLoadYahooOptionsData(args(2))
+                WaitFor(Finished)
             Case Else
                 Usage()
                 Return
@@ -35,6 +39,7 @@ Module Quotes
 
     Private Sub Usage()
         Console.WriteLine("usage: ExampleHost quotes historical|google|dividends|pifin <symbol> <from yyyy-MM-dd> <to yyyy-MM-dd>")
+        Console.WriteLine("       ExampleHost quotes cboe|options <symbol>")
     End Sub
 
     ''' <summary>Jobs O1-O4: one request for one symbol and date range, daily rows.</summary>
@@ -61,6 +66,8 @@ Module Quotes
                 For Each d In CType(request.Response, LoadYahooDividendsDataResponse).YahooDividendData.Dividends
                     Console.WriteLine("{0:yyyy-MM-dd}  {1}", d.DividendDate, d.Dividend)
                 Next
+            Case TypeOf request.Response Is LoadCBOEOptionDataResponse, TypeOf request.Response Is LoadYahooOptionsDataResponse, TypeOf request.Response Is LoadOptionExpirationDatesResponse
+                OptionChains.Print(request)
         End Select
         If rows IsNot Nothing Then
             Console.WriteLine("{0}: date        open      high      low       close     volume", request.SymbolName)

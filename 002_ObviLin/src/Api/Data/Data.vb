@@ -230,7 +230,7 @@ Namespace Api.Data
 
             'We need to find the index of the two "P"'s to get the substrings
             Dim firstP As Integer = InStr(1, optionName, "P")
-            Dim secondP As Integer = InStr(1, optionName, "P")
+            Dim secondP As Integer = InStr(firstP + 1, optionName, "P")
 
             'Pull name and expire date
             Me.Name = Mid(optionName, firstP + 1, secondP - firstP - 1)
@@ -299,7 +299,7 @@ Namespace Api.Data
 
             'We need to find the index of the two "P"'s to get the substrings
             Dim firstP As Integer = InStr(1, optionName, "P")
-            Dim secondP As Integer = InStr(1, optionName, "P")
+            Dim secondP As Integer = InStr(firstP + 1, optionName, "P")
 
             'Pull name and expire date
             Me.Name = Mid(optionName, firstP + 1, secondP - firstP - 1)
