@@ -20,7 +20,7 @@ Public Class HistoricalJobsTests
     End Sub
 
     ''' <summary>Starts a job and gives the request OnRequestFinished hands back, with the Log then.</summary>
-    Private Shared Function Load(start As Action(Of MainLoader), ByRef log As List(Of LogInfo), Optional ByRef webError As WebException = Nothing) As IxdeliaRequest
+    Friend Shared Function Load(start As Action(Of MainLoader), ByRef log As List(Of LogInfo), Optional ByRef webError As WebException = Nothing) As IxdeliaRequest
         Dim loader As New MainLoader
         Dim finished As IxdeliaRequest = Nothing, caught As WebException = Nothing
         Dim done As New ManualResetEvent(False)
