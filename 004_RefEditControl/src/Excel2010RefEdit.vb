@@ -189,6 +189,17 @@ Partial Public Class Excel2010RefEdit
     Private Sub SelectionChange(ByVal Target As Excel.Range)
     End Sub
 
+    ''' <summary>
+    ''' Selections in Excel reach SheetSelectionChange only between these two calls.
+    ''' </summary>
+    Private Sub SinkEvents()
+        If Not RefEditExcel Is Nothing Then AddHandler RefEditExcel.SheetSelectionChange, AddressOf SheetSelectionChange
+    End Sub
+
+    Private Sub UnSinkEvents()
+        If Not RefEditExcel Is Nothing Then RemoveHandler RefEditExcel.SheetSelectionChange, AddressOf SheetSelectionChange
+    End Sub
+
     Private Sub NAR(ByVal ComObj As Object)
         ' Release the COM Object From Memory...
         Try
