@@ -6,6 +6,7 @@ Module Program
 
     Sub Main(args As String())
         Select Case If(args.Length > 0, args(0), "")
+            Case "refedit" : RefEditCommand.Run()
             Case Else
                 Console.WriteLine("usage: ExampleHost <command> (see README)")
         End Select
