@@ -320,7 +320,7 @@ Public Class EditManagerForm
                 ' guard only repeats that rule.
                 If indexStart < textStart.Length Then
                     Dim textFirst As String = Mid(textStart, 1, indexStart)
-                    Dim textTwo As String = Mid(textStart, indexStart)
+                    Dim textTwo As String = Mid(textStart, indexStart + 1)
                     textStart = textFirst & vbCrLf & addText & vbCrLf & textTwo
                     textStart = Replace(textStart, vbLf, vbCrLf)
                     Me.RichTextBoxView.Rtf = MakeRTF(textStart, RichTextBoxView.Font.GdiCharSet)
