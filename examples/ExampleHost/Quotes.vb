@@ -21,7 +21,9 @@ Module Quotes
                                                                  Finished.Set()
                                                              End Sub
         Dim job = If(args.Length > 1, args(1), "")
-        Select Case job
+        Select Case If(job = "google" AndAlso Not (args.Length = 5 AndAlso args(3) Like "####-##-##"), "snapshot", job)
+            Case "realtime", "msn", "ecn", "snapshot"
+                RealTimeQuotes.Run(loader, job, args)
             Case "historical", "google", "dividends", "pifin"
                 If args.Length < 5 Then Usage() : Return
                 Historical(loader, job, args(2), ParseDate(args(3)), ParseDate(args(4)))
@@ -35,6 +37,7 @@ Module Quotes
 
     Private Sub Usage()
         Console.WriteLine("usage: ExampleHost quotes historical|google|dividends|pifin <symbol> <from yyyy-MM-dd> <to yyyy-MM-dd>")
+        Console.WriteLine("       ExampleHost quotes realtime|msn|ecn|snapshot|google <symbols…> [interval rounds]")
     End Sub
 
     ''' <summary>Jobs O1-O4: one request for one symbol and date range, daily rows.</summary>

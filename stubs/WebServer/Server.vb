@@ -42,7 +42,8 @@ Public Class Server
     Public Delegate Function Route(request As Request) As Response
 
     Private ReadOnly Routes As Route() = {
-        AddressOf HistoricalRoutes.Answer
+        AddressOf HistoricalRoutes.Answer,
+        AddressOf RealTimeRoutes.Answer
     }
 
     Private ReadOnly listener As TcpListener
