@@ -487,8 +487,8 @@ Public Class Manager
 
     Friend Sub AbortYahooRealTimeRequest()
         If Not _YahooRealTimeDataRequest Is Nothing Then
-            _YahooRealTimeDataRequest.AbortWebRequest()
             Log.AddRecord(Date.Now, Utils.GetDelayedDataFormattedSymbolsList(_YahooRealTimeDataRequest.SymbolsList), Enums.LogEvent.RequestAborted)
+            _YahooRealTimeDataRequest.AbortWebRequest()
         End If
 
     End Sub
@@ -584,8 +584,8 @@ Public Class Manager
 
     Friend Sub AbortGoogleSnapShotRequest()
         If Not _GoogleSnapShotDataRequest Is Nothing Then
-            _GoogleSnapShotDataRequest.AbortWebRequest()
             Log.AddRecord(Date.Now, _GoogleSnapShotDataRequest.SymbolName, Enums.LogEvent.RequestAborted)
+            _GoogleSnapShotDataRequest.AbortWebRequest()
         End If
     End Sub
 
@@ -604,8 +604,8 @@ Public Class Manager
 
     Friend Sub AbortMnsSnapShotRequest()
         If Not _MnsShapShotDataRequest Is Nothing Then
-            _MnsShapShotDataRequest.AbortWebRequest()
             Log.AddRecord(Date.Now, Utils.GetDelayedDataFormattedSymbolsList(_MnsShapShotDataRequest.SymbolsList), Enums.LogEvent.RequestAborted)
+            _MnsShapShotDataRequest.AbortWebRequest()
         End If
     End Sub
 
