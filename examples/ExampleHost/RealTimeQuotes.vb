@@ -18,7 +18,7 @@ Module RealTimeQuotes
         Dim symbols = args.Skip(2).ToList()
         Dim interval = 0, wanted = 1
         If symbols.Count > 2 AndAlso IsNumeric(symbols(symbols.Count - 1)) AndAlso IsNumeric(symbols(symbols.Count - 2)) Then
-            interval = CInt(symbols(symbols.Count - 2))
+            interval = If(job = "google", 0, CInt(symbols(symbols.Count - 2)))
             wanted = If(interval = 0, 1, CInt(symbols(symbols.Count - 1)))
             symbols.RemoveRange(symbols.Count - 2, 2)
         End If
