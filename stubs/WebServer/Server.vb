@@ -43,7 +43,8 @@ Public Class Server
 
     Private ReadOnly Routes As Route() = {
         AddressOf HistoricalRoutes.Answer,
-        AddressOf OptionsRoutes.Answer
+        AddressOf OptionsRoutes.Answer,
+        AddressOf RealTimeRoutes.Answer
     }
 
     Private ReadOnly listener As TcpListener
