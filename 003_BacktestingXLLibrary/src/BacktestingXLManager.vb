@@ -577,7 +577,7 @@ badCell:
             Dim tRegKey As Microsoft.Win32.RegistryKey
             tRegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\BRAREREL\BacktestingXLPro\")
             Dim Value_Path As String = CStr(tRegKey.GetValue("Path"))
-            If Not String.IsNullOrEmpty(Value_Path) Then FileNameIni = Value_Path & "\Strategys.INI"
+            If Not String.IsNullOrEmpty(Value_Path) Then FileNameIni = System.IO.Path.Combine(Value_Path, "Strategys.INI")
             LoadFileName = True
         Catch ex As Exception
         End Try
