@@ -300,7 +300,7 @@ Public Class SettingsForm
 
         ' IsNullOrEmpty lets a header made only of spaces pass.
         If String.IsNullOrEmpty(FieldTextBox.Text) Then
-            Me.TabControl1.SelectedIndex = 3
+            Me.TabControl1.SelectedTab = TabPage4
             ' The TEXTREPLICATE placeholder in the message is replaced by the label text of the
             ' failing field.
             Me.ErrorProvider.SetError(FieldTextBox, Replace(BacktestingXLManager.TextErrorField, "TEXTREPLICATE", FielfLabel.Text))
