@@ -694,6 +694,7 @@ Public Class CreateDetailedReportForm
                 If e.ColumnIndex = 0 Then
 
                     'выбираем строку.
+                    .CommitEdit(DataGridViewDataErrorContexts.Commit)
                     Dim row As DataGridViewRow = .Rows(e.RowIndex)
 
                     ' Makes the check column act like radio buttons. Checking a row clears every
@@ -750,6 +751,7 @@ Public Class CreateDetailedReportForm
                 If e.ColumnIndex = 0 Then
 
                     'запоминаем выделяемую строку.
+                    .CommitEdit(DataGridViewDataErrorContexts.Commit)
                     Dim row As DataGridViewRow = .Rows(e.RowIndex)
 
                     'проверяем, что выделяется чекбоке (т.к. если выделяется ссылка, то она возращает false, то и по
