@@ -9,6 +9,7 @@ Module Program
             Case "quotes" : Quotes.Run(args)
             Case "refedit" : RefEditCommand.Run()
             Case "settings", "registration", "update" : ManagerCommands.Run(args(0))
+            Case "report", "toolbar" : ReportCommand.Run(args(0))
             Case Else
                 Console.WriteLine("usage: ExampleHost <command> (see README)")
         End Select
