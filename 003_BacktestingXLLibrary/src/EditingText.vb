@@ -315,9 +315,9 @@ Public Class EditingText
                 strBefore = Space(sCurrent * Me.QuantityCharacters)
             End If
 
-            strLinesBefore = StrDup(iAfter, vbCrLf) ' utilisé pour la valeur before
+            strLinesBefore = Replace(Space(iAfter), " ", vbCrLf) ' utilisé pour la valeur before
 
-            strAfter = StrDup(iBefore, vbCrLf)
+            strAfter = Replace(Space(iBefore), " ", vbCrLf)
 
             ' The label goes back in column 1 and is padded so the statement keeps its column:
             ' label "10" with 8 spaces of indent becomes "10" plus 6 spaces. If the label is as
@@ -524,7 +524,7 @@ Public Class EditingText
                         ' or a comment at column 1.
                         If Len(myRowsColon(0)) = 0 Then
                         Else
-                            signColon = CheckTextLabel(myRowsColon(0))
+                            signColon = CheckTextLabel(myRowsColon(0)) AndAlso LTrim(vRow).StartsWith(myRowsColon(0) & ":")
 
                             Count = 1
                             For Each vRowColon As String In myRowsColon

@@ -8,6 +8,7 @@ Module Program
         Select Case If(args.Length > 0, args(0), "")
             Case "quotes" : Quotes.Run(args)
             Case "refedit" : RefEditCommand.Run()
+            Case "editor" : EditorCommand.Run()
             Case Else
                 Console.WriteLine("usage: ExampleHost <command> (see README)")
         End Select
