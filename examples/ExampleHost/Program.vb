@@ -10,6 +10,7 @@ Module Program
             Case "refedit" : RefEditCommand.Run()
             Case "settings", "registration", "update" : ManagerCommands.Run(args(0))
             Case "report", "toolbar" : ReportCommand.Run(args(0))
+            Case "editor" : EditorCommand.Run()
             Case Else
                 Console.WriteLine("usage: ExampleHost <command> (see README)")
         End Select
