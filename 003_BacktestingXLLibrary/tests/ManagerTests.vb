@@ -149,7 +149,13 @@ Public Class ManagerTests
                 CType(f.Controls("CheckBoxAutomatically"), CheckBox).Checked = Not automatically
                 f.Close()
             End Sub)
-        Call New BacktestingXLManager().RunAutoupdate(True)
+        Try
+            Call New BacktestingXLManager().RunAutoupdate(True)
+        Finally
+            ' Later jobs check for updates too; they must not find this newer version.
+            server.Stop()
+            File.Delete(Path.Combine(files, "TestProduct.version"))
+        End Try
         Assert.StartsWith("TestProduct Autoupdate: " & vbNewLine & "New version: 2.0.0", info)
         Assert.Equal(Not automatically, SavedSettings()("CheckBoxAutomatically"))
     End Sub
