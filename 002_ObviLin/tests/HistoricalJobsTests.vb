@@ -12,7 +12,7 @@ Imports Xunit
 ''' <summary>Jobs O1-O4 through MainLoader, as a caller starts them, against the stand-in server.</summary>
 Public Class HistoricalJobsTests
 
-    Private Shared ReadOnly Server As WebServer.Server
+    Friend Shared ReadOnly Server As WebServer.Server
 
     Shared Sub New()
         Server = New WebServer.Server(Path.GetTempPath())

@@ -12,10 +12,10 @@ Imports Xunit
 ''' <summary>Jobs O7-O11 through MainLoader, as a caller starts them, against the stand-in server.</summary>
 Public Class RealTimeJobsTests
 
-    Private Shared ReadOnly Server As WebServer.Server
+    ''' <summary>The stand-in server the historical jobs' tests start.</summary>
+    Private Shared ReadOnly Server As WebServer.Server = HistoricalJobsTests.Server
 
     Shared Sub New()
-        Server = New WebServer.Server(Path.GetTempPath())
         WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", Server.Port)
     End Sub
 
