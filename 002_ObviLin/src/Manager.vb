@@ -465,23 +465,23 @@ Public Class Manager
         ' The field is not cleared here. The Do-Load thread clears it after the callback signals
         ' DoneExecuting, which the abort brings about.
         If Not _YahooHistoricalDataRequest Is Nothing Then
-            _YahooHistoricalDataRequest.AbortWebRequest()
             Log.AddRecord(Date.Now, _YahooHistoricalDataRequest.SymbolName, Enums.LogEvent.RequestAborted)
+            _YahooHistoricalDataRequest.AbortWebRequest()
         End If
 
     End Sub
 
     Friend Sub AbortGoogleHistoricalRequest()
         If Not _GoogleHistoricalDataRequest Is Nothing Then
-            _GoogleHistoricalDataRequest.AbortWebRequest()
             Log.AddRecord(Date.Now, _GoogleHistoricalDataRequest.SymbolName, Enums.LogEvent.RequestAborted)
+            _GoogleHistoricalDataRequest.AbortWebRequest()
         End If
     End Sub
 
     Friend Sub AbortCboeOptionRequest()
         If Not _CBOEOptionDataRequest Is Nothing Then
-            _CBOEOptionDataRequest.AbortWebRequest()
             Log.AddRecord(Date.Now, _CBOEOptionDataRequest.SymbolName, Enums.LogEvent.RequestAborted)
+            _CBOEOptionDataRequest.AbortWebRequest()
         End If
     End Sub
 
@@ -495,8 +495,8 @@ Public Class Manager
 
     Friend Sub AbortYahooDividendsRequest()
         If Not _YahooDividendsDataRequest Is Nothing Then
-            _YahooDividendsDataRequest.AbortWebRequest()
             Log.AddRecord(Date.Now, _YahooDividendsDataRequest.SymbolName, Enums.LogEvent.RequestAborted)
+            _YahooDividendsDataRequest.AbortWebRequest()
 
         End If
     End Sub
@@ -577,8 +577,8 @@ Public Class Manager
 
     Friend Sub AbortPifinHistoricalRequest()
         If Not _PIFINHistoricDataRequest Is Nothing Then
-            _PIFINHistoricDataRequest.AbortWebRequest()
             Log.AddRecord(Date.Now, _PIFINHistoricDataRequest.SymbolName, Enums.LogEvent.RequestAborted)
+            _PIFINHistoricDataRequest.AbortWebRequest()
         End If
     End Sub
 

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Net
+Imports System.Net.Sockets
 Imports System.Threading
 Imports ObviLin.Api.Data
 Imports ObviLin.Api.Requests
@@ -98,6 +99,38 @@ Public Class HistoricalJobsTests
         Assert.Equal(HttpStatusCode.NotFound, CType(webError.Response, HttpWebResponse).StatusCode)
         Assert.Null(request.Response)
         Assert.Equal(New Enums.LogEvent() {Enums.LogEvent.RequestStarted, Enums.LogEvent.ConnectionError, Enums.LogEvent.RequetFinished}, log.Select(Function(l) l.LogEvent).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub AbortPendingRequest_ReturnsAndLogsAborted()
+        Dim jobs As New List(Of Tuple(Of String, Action(Of MainLoader), Action(Of MainLoader))) From {
+            Tuple.Create("AAPL", New Action(Of MainLoader)(Sub(l) l.StartLoadYahooHistoricalData(#1/2/2014#, #1/10/2014#, "AAPL", "d")), New Action(Of MainLoader)(Sub(l) l.AbortLoadYahooHistricalData())),
+            Tuple.Create("MSFT", New Action(Of MainLoader)(Sub(l) l.StartLoadGoogleHistoricalData(#1/2/2014#, #1/10/2014#, "MSFT", "d")), New Action(Of MainLoader)(Sub(l) l.AbortLoadGoogleHistoricalData())),
+            Tuple.Create("IBM", New Action(Of MainLoader)(Sub(l) l.StartLoadCBOEOptionsData("IBM")), New Action(Of MainLoader)(Sub(l) l.AbortLoadCBOEOptionsData())),
+            Tuple.Create("KO", New Action(Of MainLoader)(Sub(l) l.StartLoadYahooDividendsData("KO", #1/1/2013#, #12/31/2013#)), New Action(Of MainLoader)(Sub(l) l.AbortLoadYahooDividendsData())),
+            Tuple.Create("GE", New Action(Of MainLoader)(Sub(l) l.StartLoadPifinHistoricalData("GE", #7/3/2015#, #7/7/2015#)), New Action(Of MainLoader)(Sub(l) l.AbortPifinHistoricalData()))}
+        Dim silent As New TcpListener(IPAddress.Loopback, 0)
+        silent.Start()
+        WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", CType(silent.LocalEndpoint, IPEndPoint).Port)
+        Try
+            For Each job In jobs
+                Dim loader As New MainLoader
+                Dim canceled As New ManualResetEvent(False)
+                AddHandler loader.OnRequestCanceled, Sub(r) canceled.Set()
+                job.Item2.Invoke(loader)
+                Using client = silent.AcceptTcpClient()
+                    client.GetStream().Read(New Byte(4095) {}, 0, 4096) ' the request has gone out: the job waits for its answer
+                    job.Item3.Invoke(loader)
+                    Assert.True(canceled.WaitOne(10000), "no OnRequestCanceled for " & job.Item1)
+                End Using
+                Dim log = loader.Manager.Log.GetLogQueue().Cast(Of LogInfo).Take(2).ToList()
+                Assert.Equal(New Enums.LogEvent() {Enums.LogEvent.RequestStarted, Enums.LogEvent.RequestAborted}, log.Select(Function(l) l.LogEvent).ToArray())
+                Assert.All(log, Sub(l) Assert.Equal(job.Item1, l.TickerName))
+            Next
+        Finally
+            silent.Stop()
+            WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", Server.Port)
+        End Try
     End Sub
 
 End Class
