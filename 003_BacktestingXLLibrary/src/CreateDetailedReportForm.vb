@@ -1041,6 +1041,8 @@ Public Class CreateDetailedReportForm
         'Обновляем поля.
         LoadFields()
 
+        EnableStart()
+
     End Sub
 
 #End Region

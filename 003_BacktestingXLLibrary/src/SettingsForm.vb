@@ -173,9 +173,11 @@ Public Class SettingsForm
         EnableNumericUpDownDoNotLimitShortsPositions()
         ' Each NumericUpDown enable call runs after its positions call, so the do-not-limit box
         ' has the last word on the limit control's Enabled state. It also sets Value to 1 or
-        ' MaxLimitPositions, replacing the value just read from My.Settings.
+        ' MaxLimitPositions, so a limit saved with the box unticked is put back after it.
         EnableLongsPozitions()
         EnableNumericUpDownDoNotLimitLongPositions()
+        If Not Me.CheckBoxDoNotLimitLongPositions.Checked Then Me.NumericUpDownDoNotLimitLongPositions.Value = My.Settings.NumericUpDownDoNotLimitLongPositions
+        If Not Me.CheckBoxDoNotLimitShortPositions.Checked Then Me.NumericUpDownDoNotLimitShortPositions.Value = My.Settings.NumericUpDownDoNotLimitShortPositions
 
         ' Set Tab to display
         Select Case ParameretShowTabForm

@@ -61,6 +61,10 @@ Public Class ManagerTests
         Field(Of TextBox)(f, "TextBoxDate").Text = "Datum"
         Field(Of NumericUpDown)(f, "NumericUpDownZoom").Value = 120
         Field(Of CheckBox)(f, "CheckBoxOneDayDelay").Checked = False
+        Field(Of CheckBox)(f, "CheckBoxDoNotLimitLongPositions").Checked = False
+        Field(Of NumericUpDown)(f, "NumericUpDownDoNotLimitLongPositions").Value = 50
+        Field(Of CheckBox)(f, "CheckBoxDoNotLimitShortPositions").Checked = False
+        Field(Of NumericUpDown)(f, "NumericUpDownDoNotLimitShortPositions").Value = 7
         Field(Of Button)(f, "ButtonSave").PerformClick()
         Assert.True(f.IsDisposed)
         SavedSettings()
@@ -69,6 +73,7 @@ Public Class ManagerTests
         Assert.Equal("Datum", Field(Of TextBox)(f, "TextBoxDate").Text)
         Assert.Equal(120D, Field(Of NumericUpDown)(f, "NumericUpDownZoom").Value)
         Assert.False(Field(Of CheckBox)(f, "CheckBoxOneDayDelay").Checked)
+        Assert.Equal({50D, 7D}, {Field(Of NumericUpDown)(f, "NumericUpDownDoNotLimitLongPositions").Value, Field(Of NumericUpDown)(f, "NumericUpDownDoNotLimitShortPositions").Value})
 
         Dim asked As New List(Of String)
         WhenAsked("Yes", asked)

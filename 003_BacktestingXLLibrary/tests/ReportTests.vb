@@ -23,7 +23,7 @@ Public Class ReportTests
         BacktestingXLManager.LoadAllConstantLanguage()
         Dim strategies = xl.ActiveWorkbook.VBProject.VBComponents.Add(vbext_ComponentType.vbext_ct_StdModule)
         strategies.Name = "Strategies"
-        strategies.CodeModule.AddFromString("Sub Strategy01()" & vbCrLf & "StrategyName = ""Close above open""" & vbCrLf & "If CL > OP Then Buy" & vbCrLf & "End Sub")
+        strategies.CodeModule.InsertLines(1, "Sub Strategy01()" & vbCrLf & "StrategyName = ""Close above open""" & vbCrLf & "If CL > OP Then Buy" & vbCrLf & "End Sub")
         Dim chosen As Object() = Nothing
         For Each name In ("DetailedReportResetVariables LoadSettingsForDetailedReport LoadSettingsParameterReport LoadSettingsParameterShowReport " &
                 "LoadSettingsParameterTesting LoadSettings LoadData ReadErrorMessageBacktesting BasicBacktest CountDataArrayA SkipDay_False Today_Index " &
@@ -123,19 +123,23 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub StartWithoutStrategyOrTradesStopsWithItsMessage()
+    Public Sub StartIsGreyedUntilAutoFindFindsAStrategyAndStopsWithoutTrades()
         Dim calls As New List(Of String)
-        Dim xl = NewReportExcel(3, calls)
-        Dim messages = RunDialog(Sub(f)
-                                     xl.ActiveWorkbook.VBProject.VBComponents("Strategies").CodeModule.DeleteLines(1, 4)
-                                     Part(Of Button)(f, "ButtonAutoFind").PerformClick()
-                                     Part(Of Button)(f, "ButtonStart").PerformClick()
-                                 End Sub)
-        Assert.Equal({"Please select the strategy for calculation!"}, messages)
-        Assert.Empty(calls)
+        Dim code = NewReportExcel(3, calls).ActiveWorkbook.VBProject.VBComponents("Strategies").CodeModule
+        Dim strategy = code.Lines(1, 4)
+        code.DeleteLines(1, 4)
+        Dim startBefore = True, startAfter = False
+        RunDialog(Sub(f)
+                      startBefore = Part(Of Button)(f, "ButtonStart").Enabled
+                      code.InsertLines(1, strategy)
+                      Part(Of Button)(f, "ButtonAutoFind").PerformClick()
+                      startAfter = Part(Of Button)(f, "ButtonStart").Enabled
+                  End Sub)
+        Assert.False(startBefore)
+        Assert.True(startAfter)
 
-        xl = NewReportExcel(0, calls)
-        messages = RunDialog(Sub(f) Part(Of Button)(f, "ButtonStart").PerformClick())
+        NewReportExcel(0, calls)
+        Dim messages = RunDialog(Sub(f) Part(Of Button)(f, "ButtonStart").PerformClick())
         Assert.Equal({"No trades."}, messages)
         Assert.Equal({"BasicBacktest()", "CountDataArrayA()"}, calls.Take(calls.Count - 1).Skip(calls.Count - 3))
         Assert.StartsWith("EndReportWorkbook()", calls.Last())
