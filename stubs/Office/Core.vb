@@ -8,34 +8,19 @@ Namespace Global.Microsoft.Office.Core
 
     Public Enum MsoControlType
         msoControlButton = 1
-        msoControlEdit = 2
         msoControlDropdown = 3
-        msoControlComboBox = 4
-        msoControlPopup = 10
     End Enum
 
     Public Enum MsoButtonStyle
-        msoButtonAutomatic = 0
         msoButtonIcon = 1
-        msoButtonCaption = 2
         msoButtonIconAndCaption = 3
     End Enum
 
     Public Enum MsoBarPosition
-        msoBarLeft = 0
         msoBarTop = 1
-        msoBarRight = 2
-        msoBarBottom = 3
-        msoBarFloating = 4
-        msoBarPopup = 5
-        msoBarMenuBar = 6
     End Enum
 
     Public Enum MsoBarProtection
-        msoBarNoProtection = 0
-        msoBarNoCustomize = 1
-        msoBarNoResize = 2
-        msoBarNoMove = 4
         msoBarNoChangeVisible = 8
     End Enum
 
@@ -75,10 +60,10 @@ Namespace Global.Microsoft.Office.Core
 
         ''' <summary>The editor's own bars: the menu bar (which cannot be hidden) and its toolbars.</summary>
         Friend Sub New()
-            Dim menu = Add("Menu Bar", MsoBarPosition.msoBarMenuBar, True, False)
+            Dim menu = Add("Menu Bar", MsoBarPosition.msoBarTop, True, False)
             menu.Protection = MsoBarProtection.msoBarNoChangeVisible
             For Each caption In {"&File", "&Edit", "&View", "&Insert", "&Debug", "&Run", "&Tools", "&Window", "&Help"}
-                Dim control = menu.Controls.Add(MsoControlType.msoControlPopup)
+                Dim control = menu.Controls.Add()
                 control.Caption = caption : control.BuiltInCaption = caption
             Next
             Add("Standard", MsoBarPosition.msoBarTop, False, False)
@@ -143,17 +128,11 @@ Namespace Global.Microsoft.Office.Core
             End Get
         End Property
 
-        ''' <summary>A button, or a combo box for the edit, drop-down and combo types, at the end.</summary>
+        ''' <summary>A button, or a combo box for the drop-down type, at the end.</summary>
         Public Function Add(Optional Type As Object = Nothing, Optional Id As Object = Nothing, Optional Parameter As Object = Nothing,
                             Optional Before As Object = Nothing, Optional Temporary As Object = Nothing) As CommandBarControl
             Dim kind = If(Type Is Nothing OrElse TypeOf Type Is System.Reflection.Missing, MsoControlType.msoControlButton, CType(Type, MsoControlType))
-            Dim control As CommandBarControl
-            Select Case kind
-                Case MsoControlType.msoControlEdit, MsoControlType.msoControlDropdown, MsoControlType.msoControlComboBox
-                    control = New CommandBarComboBox(kind)
-                Case Else
-                    control = New CommandBarButton(kind)
-            End Select
+            Dim control As CommandBarControl = If(kind = MsoControlType.msoControlDropdown, New CommandBarComboBox(kind), New CommandBarButton(kind))
             Items.Add(control)
             Return control
         End Function
@@ -214,18 +193,6 @@ Namespace Global.Microsoft.Office.Core
         Public Sub AddItem(Text As String, Optional Index As Object = Nothing)
             If IsNumeric(Index) Then items.Insert(CInt(Index) - 1, Text) Else items.Add(Text)
         End Sub
-
-        Public ReadOnly Property ListCount As Integer
-            Get
-                Return items.Count
-            End Get
-        End Property
-
-        Public ReadOnly Property List(Index As Integer) As String
-            Get
-                Return items(Index - 1)
-            End Get
-        End Property
 
         ''' <summary>1-based; 0 when nothing is chosen.</summary>
         Public Property ListIndex As Integer

@@ -126,9 +126,8 @@ Namespace Global.Microsoft.Office.Interop.Excel
     End Class
 
     Friend Module Errors
-        ' HRESULTs Excel answers with: its own application error and "subscript out of range".
+        ' The HRESULT Excel answers with: its own application error.
         Public Const AppError As Integer = &H800A03EC
-        Public Const BadIndex As Integer = &H8002000B
     End Module
 
     Public Class Workbooks
@@ -271,7 +270,6 @@ Namespace Global.Microsoft.Office.Interop.Excel
         Implements DocEvents_Event
         Private ReadOnly _Parent As Workbook
         Private ReadOnly cellValues As New Dictionary(Of Long, Object)
-        Friend ReadOnly BorderValues As New Dictionary(Of String, Object)
         ' The used range only grows, as in Excel until the workbook is saved.
         Friend LastRow, LastColumn As Integer
 
@@ -402,16 +400,10 @@ Namespace Global.Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ''' <summary>A cell counted from this range's top-left corner (one index: row by row).</summary>
-        Default Public ReadOnly Property Item(RowIndex As Object, Optional ColumnIndex As Object = Nothing) As Range
+        ''' <summary>A cell counted from this range's top-left corner.</summary>
+        Default Public ReadOnly Property Item(RowIndex As Object, ColumnIndex As Object) As Range
             Get
-                Dim r, c As Integer
-                If ColumnIndex Is Nothing Then
-                    Dim width = col2 - col1 + 1
-                    r = row1 + (CInt(RowIndex) - 1) \ width : c = col1 + (CInt(RowIndex) - 1) Mod width
-                Else
-                    r = row1 + CInt(RowIndex) - 1 : c = col1 + CInt(ColumnIndex) - 1
-                End If
+                Dim r = row1 + CInt(RowIndex) - 1, c = col1 + CInt(ColumnIndex) - 1
                 Return New Range(_Worksheet, r, c, r, c)
             End Get
         End Property
@@ -429,18 +421,10 @@ Namespace Global.Microsoft.Office.Interop.Excel
             Return If(colAbs, "$", "") & ColumnLetters(c) & If(rowAbs, "$", "") & r
         End Function
 
-        ''' <summary>One cell's value; for several cells a 1-based two-dimensional array. Setting fills
-        ''' every cell with the value.</summary>
+        ''' <summary>The (top-left) cell's value. Setting fills every cell with the value.</summary>
         Public Property Value As Object
             Get
-                If row1 = row2 AndAlso col1 = col2 Then Return _Worksheet.GetCell(row1, col1)
-                Dim values = Array.CreateInstance(GetType(Object), {row2 - row1 + 1, col2 - col1 + 1}, {1, 1})
-                For r = row1 To row2
-                    For c = col1 To col2
-                        values.SetValue(_Worksheet.GetCell(r, c), r - row1 + 1, c - col1 + 1)
-                    Next
-                Next
-                Return values
+                Return _Worksheet.GetCell(row1, col1)
             End Get
             Set(value As Object)
                 For r = row1 To row2
@@ -458,25 +442,21 @@ Namespace Global.Microsoft.Office.Interop.Excel
         End Function
 
         ''' <summary>The first filled cell of this range after After (wrapping round) whose text
-        ''' matches What (* and ? wildcards); by rows (SearchOrder 1) or columns (2), forwards (1) or
-        ''' backwards (2, xlPrevious). Nothing when none matches.</summary>
+        ''' holds What (* and ? wildcards, any case); by rows (SearchOrder 1) or columns (2), forwards
+        ''' (1) or backwards (2, xlPrevious). Nothing when none matches.</summary>
         Public Function Find(What As Object, Optional After As Object = Nothing, Optional LookIn As Object = Nothing,
                              Optional LookAt As Object = Nothing, Optional SearchOrder As Object = Nothing,
                              Optional SearchDirection As Object = Nothing, Optional MatchCase As Object = Nothing,
                              Optional MatchByte As Object = Nothing, Optional SearchFormat As Object = Nothing) As Range
             Dim byColumns = IsGiven(SearchOrder) AndAlso CInt(SearchOrder) = 2
             Dim backwards = IsGiven(SearchDirection) AndAlso CInt(SearchDirection) = 2
-            Dim whole = IsGiven(LookAt) AndAlso CInt(LookAt) = 1
-            Dim caseSensitive = IsGiven(MatchCase) AndAlso CBool(MatchCase)
-            Dim pattern = WildcardPattern(CStr(What))
-            If Not whole Then pattern = "*" & pattern & "*"
-            If Not caseSensitive Then pattern = pattern.ToUpperInvariant()
+            Dim pattern = ("*" & WildcardPattern(CStr(What)) & "*").ToUpperInvariant()
             Dim start = If(IsGiven(After), DirectCast(After, Range), New Range(_Worksheet, row1, col1, row1, col1))
             Dim keyOf = Function(r As Integer, c As Integer) If(byColumns, CLng(c) << 21 Or r, CLng(r) << 21 Or c)
             Dim startKey = keyOf(start.Row, start.Column)
             Dim hits = _Worksheet.FilledCells().Where(
                 Function(rc) rc(0) >= row1 AndAlso rc(0) <= row2 AndAlso rc(1) >= col1 AndAlso rc(1) <= col2 AndAlso
-                    If(caseSensitive, CStr(_Worksheet.GetCell(rc(0), rc(1))), CStr(_Worksheet.GetCell(rc(0), rc(1))).ToUpperInvariant()) Like pattern).
+                    CStr(_Worksheet.GetCell(rc(0), rc(1))).ToUpperInvariant() Like pattern).
                 OrderBy(Function(rc) keyOf(rc(0), rc(1))).ToList()
             If hits.Count = 0 Then Return Nothing
             Dim hit = If(backwards,
@@ -489,14 +469,11 @@ Namespace Global.Microsoft.Office.Interop.Excel
             Return value IsNot Nothing AndAlso Not TypeOf value Is System.Reflection.Missing
         End Function
 
-        ' Excel's wildcards (* ?, ~ escaping) as a VB Like pattern.
+        ' Excel's wildcards (* ?) as a VB Like pattern.
         Private Shared Function WildcardPattern(what As String) As String
             Dim pattern As New System.Text.StringBuilder()
-            For i = 0 To what.Length - 1
-                Dim c = what(i)
-                If c = "~"c AndAlso i + 1 < what.Length Then
-                    i += 1 : pattern.Append("[" & what(i) & "]")
-                ElseIf c = "["c OrElse c = "#"c Then
+            For Each c In what
+                If c = "["c OrElse c = "#"c Then
                     pattern.Append("[" & c & "]")
                 Else
                     pattern.Append(c)
@@ -511,56 +488,25 @@ Namespace Global.Microsoft.Office.Interop.Excel
             Return True
         End Function
 
+        ''' <summary>Only what the RefEdit control's BordersRange names; borders are not kept.</summary>
         Public ReadOnly Property Borders As Borders
             Get
-                Return New Borders(_Worksheet, Address())
+                Return New Borders()
             End Get
         End Property
     End Class
 
     Public Class Borders
-        Private ReadOnly sheet As Worksheet
-        Private ReadOnly address As String
-
-        Friend Sub New(owner As Worksheet, rangeAddress As String)
-            sheet = owner
-            address = rangeAddress
-        End Sub
-
         Default Public ReadOnly Property Item(Index As XlBordersIndex) As Border
             Get
-                Return New Border(sheet, address & "|" & Index)
+                Return New Border()
             End Get
         End Property
     End Class
 
-    ''' <summary>One edge of a range; its settings are kept on the sheet.</summary>
     Public Class Border
-        Private ReadOnly sheet As Worksheet
-        Private ReadOnly key As String
-
-        Friend Sub New(owner As Worksheet, edgeKey As String)
-            sheet = owner
-            key = edgeKey
-        End Sub
-
         Public Property LineStyle As Object
-            Get
-                Return If(sheet.BorderValues.ContainsKey(key & "|LineStyle"), sheet.BorderValues(key & "|LineStyle"), XlLineStyle.xlLineStyleNone)
-            End Get
-            Set(value As Object)
-                sheet.BorderValues(key & "|LineStyle") = value
-            End Set
-        End Property
-
         Public Property ColorIndex As Object
-            Get
-                Return If(sheet.BorderValues.ContainsKey(key & "|ColorIndex"), sheet.BorderValues(key & "|ColorIndex"), Constants.xlAutomatic)
-            End Get
-            Set(value As Object)
-                sheet.BorderValues(key & "|ColorIndex") = value
-            End Set
-        End Property
     End Class
 
 End Namespace

@@ -11,33 +11,25 @@ Namespace Global.Microsoft.Vbe.Interop
 
     Public Enum vbext_ComponentType
         vbext_ct_StdModule = 1
-        vbext_ct_ClassModule = 2
-        vbext_ct_MSForm = 3
-        vbext_ct_Document = 100
     End Enum
 
     Public Enum vbext_ProcKind
         vbext_pk_Proc = 0
-        vbext_pk_Let = 1
-        vbext_pk_Set = 2
-        vbext_pk_Get = 3
     End Enum
 
     Public Enum vbext_WindowState
         vbext_ws_Normal = 0
-        vbext_ws_Minimize = 1
-        vbext_ws_Maximize = 2
     End Enum
 
     Public Class VBE
         Private ReadOnly _CommandBars As New CommandBars()
         Private ReadOnly _Windows As New Windows()
-        Private ReadOnly _MainWindow As New Window(Me, Function() "Microsoft Visual Basic for Applications")
+        Private ReadOnly _MainWindow As New Window(Function() "Microsoft Visual Basic for Applications")
         Private ReadOnly _Events As New Events()
 
         Friend Sub New()
-            _Windows.Add(New Window(Me, Function() "Project - VBAProject"))
-            _Windows.Add(New Window(Me, Function() "Immediate"))
+            _Windows.Add(New Window(Function() "Project - VBAProject"))
+            _Windows.Add(New Window(Function() "Immediate"))
         End Sub
 
         Public ReadOnly Property CommandBars As CommandBars
@@ -63,8 +55,6 @@ Namespace Global.Microsoft.Vbe.Interop
                 Return _Events
             End Get
         End Property
-
-        Public Property ActiveWindow As Window
     End Class
 
     Public Class Windows
@@ -82,14 +72,12 @@ Namespace Global.Microsoft.Vbe.Interop
     End Class
 
     Public Class Window
-        Private ReadOnly owner As VBE
         Private ReadOnly captionOf As Func(Of String)
 
         Public Property Visible As Boolean = True
         Public Property WindowState As vbext_WindowState
 
-        Friend Sub New(editor As VBE, caption As Func(Of String))
-            owner = editor
+        Friend Sub New(caption As Func(Of String))
             captionOf = caption
         End Sub
 
@@ -99,8 +87,8 @@ Namespace Global.Microsoft.Vbe.Interop
             End Get
         End Property
 
+        ''' <summary>Nothing here reads which window has the focus.</summary>
         Public Sub SetFocus()
-            owner.ActiveWindow = Me
         End Sub
     End Class
 
@@ -162,25 +150,19 @@ Namespace Global.Microsoft.Vbe.Interop
             End Get
         End Property
 
-        ''' <summary>A new empty module named as the editor names it (Module1, Class1, UserForm1...).</summary>
+        ''' <summary>A new empty module named as the editor names it (Module1, Module2...).</summary>
         Public Function Add(ComponentType As vbext_ComponentType) As VBComponent
-            Dim stem = If(ComponentType = vbext_ComponentType.vbext_ct_ClassModule, "Class",
-                          If(ComponentType = vbext_ComponentType.vbext_ct_MSForm, "UserForm", "Module"))
             Dim n = 1
-            While Items.Any(Function(c) String.Equals(c.Name, stem & n, StringComparison.OrdinalIgnoreCase))
+            While Items.Any(Function(c) String.Equals(c.Name, "Module" & n, StringComparison.OrdinalIgnoreCase))
                 n += 1
             End While
-            Dim component As New VBComponent(project, stem & n, ComponentType)
+            Dim component As New VBComponent(project, "Module" & n)
             Items.Add(component)
             Return component
         End Function
 
         Friend Sub AddDocument(name As String)
-            Items.Add(New VBComponent(project, name, vbext_ComponentType.vbext_ct_Document))
-        End Sub
-
-        Public Sub Remove(VBComponent As VBComponent)
-            Items.Remove(VBComponent)
+            Items.Add(New VBComponent(project, name))
         End Sub
     End Class
 
@@ -188,13 +170,11 @@ Namespace Global.Microsoft.Vbe.Interop
         Private ReadOnly _CodeModule As CodeModule
 
         Public Property Name As String
-        Public ReadOnly Property Type As vbext_ComponentType
         Friend ReadOnly Project As VBProject
 
-        Friend Sub New(owner As VBProject, componentName As String, kind As vbext_ComponentType)
+        Friend Sub New(owner As VBProject, componentName As String)
             Project = owner
             Name = componentName
-            Type = kind
             _CodeModule = New CodeModule(Me)
         End Sub
 
@@ -243,12 +223,6 @@ Namespace Global.Microsoft.Vbe.Interop
             codeLines.RemoveRange(StartLine - 1, Count)
         End Sub
 
-        ''' <summary>As the editor does: before the first procedure, or at the end when there is none.</summary>
-        Public Sub AddFromString(String_ As String)
-            Dim first = codeLines.FindIndex(Function(l) Regex.IsMatch(l, ProcHead & "(Sub|Function|Property\s+(Get|Let|Set))\s", RegexOptions.IgnoreCase))
-            InsertLines(If(first < 0, codeLines.Count + 1, first + 1), String_)
-        End Sub
-
         ''' <summary>Plain text search from (StartLine, StartColumn) to (EndLine, EndColumn); when found
         ''' the four bounds are set to the match.</summary>
         Public Function Find(Target As String, ByRef StartLine As Integer, ByRef StartColumn As Integer, ByRef EndLine As Integer,
@@ -259,22 +233,13 @@ Namespace Global.Microsoft.Vbe.Interop
                 Dim text = codeLines(ln - 1)
                 Dim col = If(ln = StartLine, Math.Max(StartColumn, 1), 1)
                 Dim lastCol = If(ln = EndLine, EndColumn, Integer.MaxValue)
-                Do While col <= text.Length
-                    Dim at = text.IndexOf(Target, col - 1, comparison)
-                    If at < 0 OrElse at + Target.Length > lastCol Then Exit Do
-                    If Not WholeWord OrElse ((at = 0 OrElse Not IsWordChar(text(at - 1))) AndAlso
-                            (at + Target.Length = text.Length OrElse Not IsWordChar(text(at + Target.Length)))) Then
-                        StartLine = ln : EndLine = ln : StartColumn = at + 1 : EndColumn = at + 1 + Target.Length
-                        Return True
-                    End If
-                    col = at + 2
-                Loop
+                Dim at = If(col <= text.Length, text.IndexOf(Target, col - 1, comparison), -1)
+                If at >= 0 AndAlso at + Target.Length <= lastCol Then
+                    StartLine = ln : EndLine = ln : StartColumn = at + 1 : EndColumn = at + 1 + Target.Length
+                    Return True
+                End If
             Next
             Return False
-        End Function
-
-        Private Shared Function IsWordChar(c As Char) As Boolean
-            Return Char.IsLetterOrDigit(c) OrElse c = "_"c
         End Function
 
         ''' <summary>The first line of the procedure: comments and blank codeLines above its Sub/Function line
@@ -293,8 +258,7 @@ Namespace Global.Microsoft.Vbe.Interop
         End Function
 
         Private Function FindProcLine(procName As String, kind As vbext_ProcKind) As Integer
-            Dim keyword = {"(Sub|Function)", "Property\s+Let", "Property\s+Set", "Property\s+Get"}(kind)
-            Dim head As New Regex(ProcHead & keyword & "\s+" & Regex.Escape(procName) & "\b", RegexOptions.IgnoreCase)
+            Dim head As New Regex(ProcHead & "(Sub|Function)\s+" & Regex.Escape(procName) & "\b", RegexOptions.IgnoreCase)
             Return codeLines.FindIndex(Function(l) head.IsMatch(l))
         End Function
 
@@ -321,17 +285,11 @@ Namespace Global.Microsoft.Vbe.Interop
             component = owner
         End Sub
 
-        ''' <summary>The code window "Book - Module (Code)", made on first Show.</summary>
-        Public ReadOnly Property Window As Window
-            Get
-                Return _Window
-            End Get
-        End Property
-
+        ''' <summary>Opens the code window "Book - Module (Code)", made on first Show.</summary>
         Public Sub Show()
             Dim editor = component.Project.Workbook.Application.VBE
             If _Window Is Nothing Then
-                _Window = New Window(editor, Function() component.Project.Workbook.Name & " - " & component.Name & " (Code)")
+                _Window = New Window(Function() component.Project.Workbook.Name & " - " & component.Name & " (Code)")
                 editor.Windows.Add(_Window)
             End If
             _Window.Visible = True
@@ -345,7 +303,7 @@ Namespace Global.Microsoft.Vbe.Interop
         ''' <summary>A new project's references: the VBA, Excel, OLE and Office libraries.</summary>
         Friend Sub New()
             For Each name In {"VBA", "Excel", "stdole", "Office"}
-                Items.Add(New Reference(name, name))
+                Items.Add(New Reference(name))
             Next
         End Sub
 
@@ -360,7 +318,7 @@ Namespace Global.Microsoft.Vbe.Interop
             If Items.Any(Function(r) String.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase)) Then
                 Throw New COMException("Name conflicts with existing module, project, or object library", &H800A802D)
             End If
-            Dim reference As New Reference(name, FileName)
+            Dim reference As New Reference(name)
             Items.Add(reference)
             Return reference
         End Function
@@ -368,11 +326,9 @@ Namespace Global.Microsoft.Vbe.Interop
 
     Public Class Reference
         Public ReadOnly Property Name As String
-        Public ReadOnly Property FullPath As String
 
-        Friend Sub New(projectName As String, path As String)
+        Friend Sub New(projectName As String)
             Name = projectName
-            FullPath = path
         End Sub
     End Class
 

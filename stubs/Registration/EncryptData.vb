@@ -4,10 +4,7 @@ Namespace Global.EncryptData
 
     Public Class cReg
 
-        Private ReadOnly groupNameValue As String
-
         Public Sub New(ByVal GroupNameProduct As String, ByVal secredIDstring As String, ByVal AppId As String)
-            groupNameValue = GroupNameProduct
         End Sub
 
         Public Property GroupProduct As Long

@@ -18,8 +18,6 @@ Namespace Global.RegistrationForm
         Public ReadOnly Fields As New List(Of TextBox)
         Public WithEvents ButtonRegister As New Button With {.Text = "Register", .Location = New Point(110, 120), .Size = New Size(90, 25)}
         Public ReadOnly ButtonCancel As New Button With {.Text = "Cancel", .Location = New Point(210, 120), .Size = New Size(90, 25), .DialogResult = DialogResult.Cancel}
-        ''' <summary>The last message the form reported (also shown in a message box).</summary>
-        Public LastMessage As String
 
         Public Sub New()
             ClientSize = New Size(320, 160)
@@ -56,7 +54,6 @@ Namespace Global.RegistrationForm
         End Sub
 
         Private Sub Report(ByVal message As String)
-            LastMessage = message
             MsgBox(message, MsgBoxStyle.Exclamation, TextTitleProject)
         End Sub
 
