@@ -37,6 +37,29 @@ Public Class HistoricalJobsTests
         Return finished
     End Function
 
+    ''' <summary>Starts a job against a proxy that takes the request and never answers, calls abort once
+    ''' the request has gone out and gives the Log after OnRequestCanceled.</summary>
+    Friend Shared Function AbortPending(start As Action(Of MainLoader), abort As Action(Of MainLoader)) As List(Of LogInfo)
+        Dim silent As New TcpListener(IPAddress.Loopback, 0)
+        silent.Start()
+        WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", CType(silent.LocalEndpoint, IPEndPoint).Port)
+        Try
+            Dim loader As New MainLoader
+            Dim canceled As New ManualResetEvent(False)
+            AddHandler loader.OnRequestCanceled, Sub(r) canceled.Set()
+            start(loader)
+            Using client = silent.AcceptTcpClient()
+                client.GetStream().Read(New Byte(4095) {}, 0, 4096)
+                abort(loader)
+                Assert.True(canceled.WaitOne(10000), "no OnRequestCanceled")
+            End Using
+            Return loader.Manager.Log.GetLogQueue().Cast(Of LogInfo).ToList()
+        Finally
+            silent.Stop()
+            WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", Server.Port)
+        End Try
+    End Function
+
     Private Shared Sub AssertStartedAndFinished(log As List(Of LogInfo), symbol As String)
         Assert.Equal(New Enums.LogEvent() {Enums.LogEvent.RequestStarted, Enums.LogEvent.RequetFinished}, log.Select(Function(l) l.LogEvent).ToArray())
         Assert.All(log, Sub(l) Assert.Equal(symbol, l.TickerName))
@@ -103,34 +126,15 @@ Public Class HistoricalJobsTests
 
     <Fact>
     Public Sub AbortPendingRequest_ReturnsAndLogsAborted()
-        Dim jobs As New List(Of Tuple(Of String, Action(Of MainLoader), Action(Of MainLoader))) From {
-            Tuple.Create("AAPL", New Action(Of MainLoader)(Sub(l) l.StartLoadYahooHistoricalData(#1/2/2014#, #1/10/2014#, "AAPL", "d")), New Action(Of MainLoader)(Sub(l) l.AbortLoadYahooHistricalData())),
-            Tuple.Create("MSFT", New Action(Of MainLoader)(Sub(l) l.StartLoadGoogleHistoricalData(#1/2/2014#, #1/10/2014#, "MSFT", "d")), New Action(Of MainLoader)(Sub(l) l.AbortLoadGoogleHistoricalData())),
-            Tuple.Create("IBM", New Action(Of MainLoader)(Sub(l) l.StartLoadCBOEOptionsData("IBM")), New Action(Of MainLoader)(Sub(l) l.AbortLoadCBOEOptionsData())),
-            Tuple.Create("KO", New Action(Of MainLoader)(Sub(l) l.StartLoadYahooDividendsData("KO", #1/1/2013#, #12/31/2013#)), New Action(Of MainLoader)(Sub(l) l.AbortLoadYahooDividendsData())),
-            Tuple.Create("GE", New Action(Of MainLoader)(Sub(l) l.StartLoadPifinHistoricalData("GE", #7/3/2015#, #7/7/2015#)), New Action(Of MainLoader)(Sub(l) l.AbortPifinHistoricalData()))}
-        Dim silent As New TcpListener(IPAddress.Loopback, 0)
-        silent.Start()
-        WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", CType(silent.LocalEndpoint, IPEndPoint).Port)
-        Try
-            For Each job In jobs
-                Dim loader As New MainLoader
-                Dim canceled As New ManualResetEvent(False)
-                AddHandler loader.OnRequestCanceled, Sub(r) canceled.Set()
-                job.Item2.Invoke(loader)
-                Using client = silent.AcceptTcpClient()
-                    client.GetStream().Read(New Byte(4095) {}, 0, 4096) ' the request has gone out: the job waits for its answer
-                    job.Item3.Invoke(loader)
-                    Assert.True(canceled.WaitOne(10000), "no OnRequestCanceled for " & job.Item1)
-                End Using
-                Dim log = loader.Manager.Log.GetLogQueue().Cast(Of LogInfo).Take(2).ToList()
-                Assert.Equal(New Enums.LogEvent() {Enums.LogEvent.RequestStarted, Enums.LogEvent.RequestAborted}, log.Select(Function(l) l.LogEvent).ToArray())
-                Assert.All(log, Sub(l) Assert.Equal(job.Item1, l.TickerName))
-            Next
-        Finally
-            silent.Stop()
-            WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", Server.Port)
-        End Try
+        Dim assertAborted = Sub(symbol As String, log As List(Of LogInfo))
+                                Assert.Equal(New Enums.LogEvent() {Enums.LogEvent.RequestStarted, Enums.LogEvent.RequestAborted}, log.Take(2).Select(Function(l) l.LogEvent).ToArray())
+                                Assert.All(log.Take(2), Sub(l) Assert.Equal(symbol, l.TickerName))
+                            End Sub
+        assertAborted("AAPL", AbortPending(Sub(l) l.StartLoadYahooHistoricalData(#1/2/2014#, #1/10/2014#, "AAPL", "d"), Sub(l) l.AbortLoadYahooHistricalData()))
+        assertAborted("MSFT", AbortPending(Sub(l) l.StartLoadGoogleHistoricalData(#1/2/2014#, #1/10/2014#, "MSFT", "d"), Sub(l) l.AbortLoadGoogleHistoricalData()))
+        assertAborted("IBM", AbortPending(Sub(l) l.StartLoadCBOEOptionsData("IBM"), Sub(l) l.AbortLoadCBOEOptionsData()))
+        assertAborted("KO", AbortPending(Sub(l) l.StartLoadYahooDividendsData("KO", #1/1/2013#, #12/31/2013#), Sub(l) l.AbortLoadYahooDividendsData()))
+        assertAborted("GE", AbortPending(Sub(l) l.StartLoadPifinHistoricalData("GE", #7/3/2015#, #7/7/2015#), Sub(l) l.AbortPifinHistoricalData()))
     End Sub
 
 End Class

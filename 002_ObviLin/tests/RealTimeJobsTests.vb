@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Threading
 Imports System.Windows.Forms
 Imports ObviLin.Api.Data
@@ -138,24 +137,9 @@ Public Class RealTimeJobsTests
 
     <Fact>
     Public Sub AbortMidRound_LogsAbortedAndCanceled()
-        Dim silent As New TcpListener(IPAddress.Loopback, 0)
-        silent.Start()
-        WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", CType(silent.LocalEndpoint, IPEndPoint).Port)
-        Try
-            Dim loader As New MainLoader
-            Dim canceled As New ManualResetEvent(False)
-            AddHandler loader.OnRequestCanceled, Sub(r) canceled.Set()
-            loader.StartLoadYahooRealTimeData(New List(Of String) From {"AAPL", "MSFT"}, 0)
-            Using client = silent.AcceptTcpClient()
-                loader.AbortLoadRealTimeData()
-                Assert.True(canceled.WaitOne(10000), "no OnRequestCanceled")
-            End Using
-            Assert.Equal(New Enums.LogEvent() {Enums.LogEvent.RequestStarted, Enums.LogEvent.RequestAborted, Enums.LogEvent.RequestCanceled},
-                         loader.Manager.Log.GetLogQueue().Cast(Of LogInfo).Select(Function(l) l.LogEvent).Take(3).ToArray())
-        Finally
-            silent.Stop()
-            WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", Server.Port)
-        End Try
+        Dim log = HistoricalJobsTests.AbortPending(Sub(l) l.StartLoadYahooRealTimeData(New List(Of String) From {"AAPL", "MSFT"}, 0), Sub(l) l.AbortLoadRealTimeData())
+        Assert.Equal(New Enums.LogEvent() {Enums.LogEvent.RequestStarted, Enums.LogEvent.RequestAborted, Enums.LogEvent.RequestCanceled},
+                     log.Select(Function(l) l.LogEvent).Take(3).ToArray())
     End Sub
 
 End Class
