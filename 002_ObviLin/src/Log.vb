@@ -6,7 +6,7 @@ Imports ObviLin.Enums
 Public Class Log
 
     ''' <summary>
-    ''' AddRecord, Clear and both copy methods lock on this list's SyncRoot.
+    ''' AddRecord, Clear, both copy methods and the lookup lock on this list's SyncRoot.
     ''' </summary>
     Private ReadOnly _logQueue As New ArrayList
 
@@ -57,13 +57,15 @@ Public Class Log
     ''' </summary>
     Public Function GetRecordByTickerNameAndErrorCode(ByRef ticker As String, ByRef statusCode As LogEvent) As LogInfo
 
-        For Each lInfo As LogInfo In _logQueue
+        SyncLock _logQueue.SyncRoot
+            For Each lInfo As LogInfo In _logQueue
 
-            If lInfo.TickerName = ticker And lInfo.LogEvent = statusCode Then
-                Return lInfo
-            End If
+                If lInfo.TickerName = ticker And lInfo.LogEvent = statusCode Then
+                    Return lInfo
+                End If
 
-        Next
+            Next
+        End SyncLock
 
         Return Nothing
     End Function

@@ -675,6 +675,9 @@ Public Class MainLoader
                         End If
                         Exit Sub
                     End If
+                    ' Without a response (a web error, cancel or time-out, already logged) the load
+                    ' ends here.
+                    RaiseEvent OnRequestFinished(request)
                 Else
                     RaiseEvent OnRequestFinished(request)
                 End If
@@ -824,7 +827,9 @@ Public Class MainLoader
                 _isComplexYahooRealTimeRequest = False
                 _manager.RequestYahooRealTimeData(_rtSymbols)
             End If
-            ' A zero interval means a single request and no refresh timer.
+            ' A zero interval means a single request and no refresh timer. The timer of an earlier
+            ' start is stopped first, so only one keeps refreshing.
+            KillYahooRealTimeDataLoadTimer()
             If _rtRequestInterval <> 0 Then
                 CreateYahooRealTimeDataLoadTimer()
             End If
@@ -916,6 +921,7 @@ Public Class MainLoader
         _manager.Log.Clear()
         If _manager.IsInternetAvailable Then
             _manager.QueueEcnRealTimeRequests(_ecnSymbols)
+            KillYahooECNDataLoadTimer()
             If _rtRequestInterval <> 0 Then
                 CreateYahooECNDataLoadTimer()
             End If
@@ -941,6 +947,7 @@ Public Class MainLoader
         _manager.Log.Clear()
         If _manager.IsInternetAvailable Then
             _manager.QueueYahooSnapShotRequests(_snapShotSymbols)
+            KillYahooSnapShotDataLoadTimer()
             If _rtRequestInterval <> 0 Then
                 CreateYahooSnapShotDataLoadTimer()
             End If
@@ -1022,6 +1029,7 @@ Public Class MainLoader
                 _isComplexMsnSnapShotRequest = False
                 _manager.RequestMnsSnapShotData(_msnSymbols)
             End If
+            KillMsnSnapShotDataLoadTimer()
             If _rtRequestInterval <> 0 Then
                 CreateMsnSnapShotDataLoadTimer()
             End If

@@ -60,10 +60,13 @@ Public Class Manager
             End If
         Catch ex As WebException
             RaiseEvent OnRequestCanceledEvent(IxdeliaRequest)
+            IxdeliaRequest.DoneExecuting.Set()
         Catch ex As InvalidOperationException
             RaiseEvent OnExceptionEvent(ex, IxdeliaRequest)
+            IxdeliaRequest.DoneExecuting.Set()
         Catch ex As Exception
             RaiseEvent OnExceptionEvent(ex, IxdeliaRequest)
+            IxdeliaRequest.DoneExecuting.Set()
         End Try
 
     End Sub
@@ -79,6 +82,8 @@ Public Class Manager
             IxdeliaRequest.Request.BeginGetResponse(New AsyncCallback(AddressOf RespStreamCallbackSync), IxdeliaRequest)
         Catch ex As WebException
             Console.Write("Web exception posible with no http://")
+            IxdeliaRequest.Request = Nothing
+            RaiseEvent OnWebExceptionEvent(ex, IxdeliaRequest)
         End Try
     End Sub
 
@@ -104,6 +109,7 @@ Public Class Manager
                     RaiseEvent OnErrorStatusEvent(response.StatusCode)
                 End If
             Catch ex As WebException
+                response = CType(ex.Response, System.Net.HttpWebResponse)
                 If ex.Status = WebExceptionStatus.RequestCanceled Then
                     RaiseEvent OnRequestCanceledEvent(IxdeliaRequest)
                 ElseIf ex.Status = WebExceptionStatus.Timeout Then
@@ -111,6 +117,8 @@ Public Class Manager
                 Else
                     RaiseEvent OnWebExceptionEvent(ex, IxdeliaRequest)
                 End If
+            Catch ex As Exception
+                RaiseEvent OnExceptionEvent(ex, IxdeliaRequest)
             End Try
         Finally
             If (response IsNot Nothing) Then
@@ -139,11 +147,14 @@ Public Class Manager
                     RaiseEvent OnErrorStatusEvent(response.StatusCode)
                 End If
             Catch ex As WebException
+                response = CType(ex.Response, System.Net.HttpWebResponse)
                 If ex.Status = WebExceptionStatus.RequestCanceled Then
                     RaiseEvent OnRequestCanceledEvent(IxdeliaRequest)
                 Else
                     RaiseEvent OnWebExceptionEvent(ex, IxdeliaRequest)
                 End If
+            Catch ex As Exception
+                RaiseEvent OnExceptionEvent(ex, IxdeliaRequest)
             End Try
         Finally
             If (response IsNot Nothing) Then
@@ -226,14 +237,16 @@ Public Class Manager
     End Sub
 
     Friend Sub QueueMnsRequests(ByRef symbolsListList As List(Of List(Of String)))
-        For Each symbolList As List(Of String) In symbolsListList
-            Dim Request As New Api.Requests.LoadMnsShapShotDataRequest(Me, symbolList)
-            ' A request whose SymbolsList key is already present is dropped, not replaced. Entries
-            ' stay until AbortMnsRequests clears the table.
-            If Not MnsShapShotDataRequests.Contains(Request.SymbolsList) Then
-                MnsShapShotDataRequests.Add(Request.SymbolsList, Request)
-            End If
-        Next
+        SyncLock MnsShapShotDataRequests.SyncRoot
+            For Each symbolList As List(Of String) In symbolsListList
+                Dim Request As New Api.Requests.LoadMnsShapShotDataRequest(Me, symbolList)
+                ' A request whose SymbolsList key is already present is dropped, not replaced. Entries
+                ' stay until AbortMnsRequests clears the table.
+                If Not MnsShapShotDataRequests.Contains(Request.SymbolsList) Then
+                    MnsShapShotDataRequests.Add(Request.SymbolsList, Request)
+                End If
+            Next
+        End SyncLock
 
         ' The started thread sends every request in the table, including ones queued by earlier
         ' calls that were never cleared.
@@ -243,12 +256,14 @@ Public Class Manager
 
 
     Friend Sub QueueYahooRealTimeRequests(ByRef symbolsListList As List(Of List(Of String)))
-        For Each symbolList As List(Of String) In symbolsListList
-            Dim Request As New Api.Requests.LoadYahooRealTimeDataRequest(Me, symbolList)
-            If Not YahooRealTimeDataRequests.Contains(Request.SymbolsList) Then
-                YahooRealTimeDataRequests.Add(Request.SymbolsList, Request)
-            End If
-        Next
+        SyncLock YahooRealTimeDataRequests.SyncRoot
+            For Each symbolList As List(Of String) In symbolsListList
+                Dim Request As New Api.Requests.LoadYahooRealTimeDataRequest(Me, symbolList)
+                If Not YahooRealTimeDataRequests.Contains(Request.SymbolsList) Then
+                    YahooRealTimeDataRequests.Add(Request.SymbolsList, Request)
+                End If
+            Next
+        End SyncLock
 
         StartThread(AddressOf DoLoadYahooRealTimeDataList)
     End Sub
@@ -266,24 +281,28 @@ Public Class Manager
     End Sub
 
     Friend Sub QueueEcnRealTimeRequests(ByRef tickersList As IEnumerable(Of String))
-        For Each symbol As String In tickersList
-            Dim Request As New Api.Requests.LoadYahooECNRealTimeDataRequest(Me, symbol)
-            ' Keyed by symbol, so a symbol already queued keeps its earlier request. The new
-            ' request built above is then discarded.
-            If Not ECNRealTimeDataComponents.Contains(symbol) Then
-                ECNRealTimeDataComponents.Add(symbol, Request)
-            End If
-        Next
+        SyncLock ECNRealTimeDataComponents.SyncRoot
+            For Each symbol As String In tickersList
+                Dim Request As New Api.Requests.LoadYahooECNRealTimeDataRequest(Me, symbol)
+                ' Keyed by symbol, so a symbol already queued keeps its earlier request. The new
+                ' request built above is then discarded.
+                If Not ECNRealTimeDataComponents.Contains(symbol) Then
+                    ECNRealTimeDataComponents.Add(symbol, Request)
+                End If
+            Next
+        End SyncLock
         StartThread(AddressOf DoLoadYahooECNRealTimeData)
     End Sub
 
     Friend Sub QueueYahooSnapShotRequests(ByRef tickersList As IEnumerable(Of String))
-        For Each symbol As String In tickersList
-            Dim Request As New Api.Requests.LoadYahooSnapShotDataRequest(Me, symbol)
-            If Not YahooSnapShotDataComponents.Contains(symbol) Then
-                YahooSnapShotDataComponents.Add(symbol, Request)
-            End If
-        Next
+        SyncLock YahooSnapShotDataComponents.SyncRoot
+            For Each symbol As String In tickersList
+                Dim Request As New Api.Requests.LoadYahooSnapShotDataRequest(Me, symbol)
+                If Not YahooSnapShotDataComponents.Contains(symbol) Then
+                    YahooSnapShotDataComponents.Add(symbol, Request)
+                End If
+            Next
+        End SyncLock
         StartThread(AddressOf DoLoadYahooSnapShotData)
     End Sub
 
@@ -362,12 +381,14 @@ Public Class Manager
     End Sub
 
     Private Sub DoLoadYahooRealTimeData()
-        StartWebRequest(_YahooRealTimeDataRequest)
-        ' The field can be replaced or cleared by another call while this thread runs, hence the
-        ' Nothing check before waiting on it.
-        If (_YahooRealTimeDataRequest IsNot Nothing) Then
-            _YahooRealTimeDataRequest.DoneExecuting.WaitOne()
-            _YahooRealTimeDataRequest = Nothing
+        ' The field can be replaced or cleared by another call while this thread runs, so the
+        ' thread keeps the request it starts, waits on that one and clears the field only while it
+        ' still holds that request.
+        Dim request = _YahooRealTimeDataRequest
+        If (request IsNot Nothing) Then
+            StartWebRequest(request)
+            request.DoneExecuting.WaitOne()
+            Interlocked.CompareExchange(_YahooRealTimeDataRequest, Nothing, request)
         End If
     End Sub
 
@@ -383,7 +404,11 @@ Public Class Manager
             While ECNRealTimeDataComponentsEnumerator.MoveNext()
                 'Request for Each symbol
                 Dim Request As Object = ECNRealTimeDataComponentsEnumerator.Current
-                StartWebRequestAsync(CType(Request.Value, Api.Requests.IxdeliaRequest))
+                ' A request still in flight (the callback has not yet cleared its Request) is not
+                ' sent again; the lists below follow the same rule.
+                If CType(Request.Value, Api.Requests.IxdeliaRequest).Request Is Nothing Then
+                    StartWebRequestAsync(CType(Request.Value, Api.Requests.IxdeliaRequest))
+                End If
             End While
         End SyncLock
     End Sub
@@ -394,7 +419,9 @@ Public Class Manager
             'returnDictionary Request
             While YahooSnapShotDataComponentsEnumerator.MoveNext()
                 Dim Request As Object = YahooSnapShotDataComponentsEnumerator.Current
-                StartWebRequestAsync(CType(Request.Value, Api.Requests.IxdeliaRequest))
+                If CType(Request.Value, Api.Requests.IxdeliaRequest).Request Is Nothing Then
+                    StartWebRequestAsync(CType(Request.Value, Api.Requests.IxdeliaRequest))
+                End If
             End While
         End SyncLock
     End Sub
@@ -413,7 +440,9 @@ Public Class Manager
             While YahooSnapShotDataComponentsEnumerator.MoveNext()
                 'Request for Each symbol
                 Dim Request As Object = YahooSnapShotDataComponentsEnumerator.Current
-                StartWebRequestAsync(CType(Request.Value, Api.Requests.IxdeliaRequest))
+                If CType(Request.Value, Api.Requests.IxdeliaRequest).Request Is Nothing Then
+                    StartWebRequestAsync(CType(Request.Value, Api.Requests.IxdeliaRequest))
+                End If
             End While
         End SyncLock
     End Sub
@@ -443,10 +472,11 @@ Public Class Manager
     End Sub
 
     Private Sub DoLoadMnsShapShotData()
-        StartWebRequest(_MnsShapShotDataRequest)
-        If (_MnsShapShotDataRequest IsNot Nothing) Then
-            _MnsShapShotDataRequest.DoneExecuting.WaitOne()
-            _MnsShapShotDataRequest = Nothing
+        Dim request = _MnsShapShotDataRequest
+        If (request IsNot Nothing) Then
+            StartWebRequest(request)
+            request.DoneExecuting.WaitOne()
+            Interlocked.CompareExchange(_MnsShapShotDataRequest, Nothing, request)
         End If
     End Sub
 
@@ -456,7 +486,9 @@ Public Class Manager
             'returnDictionary Request
             While MnsShapShotDataListEnumerator.MoveNext()
                 Dim Request As Object = MnsShapShotDataListEnumerator.Current
-                StartWebRequestAsync(CType(Request.Value, Api.Requests.IxdeliaRequest))
+                If CType(Request.Value, Api.Requests.IxdeliaRequest).Request Is Nothing Then
+                    StartWebRequestAsync(CType(Request.Value, Api.Requests.IxdeliaRequest))
+                End If
             End While
         End SyncLock
     End Sub

@@ -21,19 +21,19 @@ Public Class HistoricalJobsTests
     End Sub
 
     ''' <summary>Starts a job and gives the request OnRequestFinished hands back, with the Log then.</summary>
-    Friend Shared Function Load(start As Action(Of MainLoader), ByRef log As List(Of LogInfo), Optional ByRef webError As WebException = Nothing) As IxdeliaRequest
+    Friend Shared Function Load(start As Action(Of MainLoader), ByRef log As List(Of LogInfo), Optional ByRef errorStatus As HttpStatusCode = Nothing) As IxdeliaRequest
         Dim loader As New MainLoader
-        Dim finished As IxdeliaRequest = Nothing, caught As WebException = Nothing
+        Dim finished As IxdeliaRequest = Nothing, status As HttpStatusCode
         Dim done As New ManualResetEvent(False)
         AddHandler loader.OnRequestFinished, Sub(r)
                                                  finished = r
                                                  done.Set()
                                              End Sub
-        AddHandler loader.OnRequestWebExceprion, Sub(ex, r) caught = ex
+        AddHandler loader.OnRequestWebExceprion, Sub(ex, r) status = CType(ex.Response, HttpWebResponse).StatusCode
         start(loader)
         Assert.True(done.WaitOne(30000), "no OnRequestFinished")
         log = loader.Manager.Log.GetLogQueue().Cast(Of LogInfo).ToList()
-        webError = caught
+        errorStatus = status
         Return finished
     End Function
 
@@ -100,6 +100,8 @@ Public Class HistoricalJobsTests
         Assert.Equal({#5/15/2013#, #8/15/2013#, #11/15/2013#}, dividends.Select(Function(d) d.DividendDate))
         Assert.Equal(Dividend("KO", #8/15/2013#), dividends(1).Dividend)
         AssertStartedAndFinished(log, "KO")
+        ' A blank line, such as a file's trailing one, gives no amount instead of throwing.
+        Assert.Equal(0D, New YahooDividend("").Dividend)
     End Sub
 
     <Fact>
@@ -116,10 +118,10 @@ Public Class HistoricalJobsTests
 
     <Fact>
     Public Sub UnknownSymbol_IsAConnectionErrorInTheLog()
-        Dim log As List(Of LogInfo) = Nothing, webError As WebException = Nothing
-        Dim request = Load(Sub(l) l.StartLoadYahooHistoricalData(#1/2/2014#, #1/10/2014#, "NO_SUCH_SYMBOL", "d"), log, webError)
+        Dim log As List(Of LogInfo) = Nothing, status As HttpStatusCode
+        Dim request = Load(Sub(l) l.StartLoadYahooHistoricalData(#1/2/2014#, #1/10/2014#, "NO_SUCH_SYMBOL", "d"), log, status)
 
-        Assert.Equal(HttpStatusCode.NotFound, CType(webError.Response, HttpWebResponse).StatusCode)
+        Assert.Equal(HttpStatusCode.NotFound, status)
         Assert.Null(request.Response)
         Assert.Equal(New Enums.LogEvent() {Enums.LogEvent.RequestStarted, Enums.LogEvent.ConnectionError, Enums.LogEvent.RequetFinished}, log.Select(Function(l) l.LogEvent).ToArray())
     End Sub

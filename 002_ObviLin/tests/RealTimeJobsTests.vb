@@ -88,6 +88,31 @@ Public Class RealTimeJobsTests
     End Sub
 
     <Fact>
+    Public Sub StartingAgain_ReplacesTheRefreshTimerSoAbortEndsTheRounds()
+        Dim loader As New MainLoader
+        Dim started = 0
+        AddHandler loader.OnRequestStart, Sub(r) Interlocked.Increment(started)
+        Dim pump = Sub(seconds As Double)
+                       Dim until = Date.Now.AddSeconds(seconds)
+                       While Date.Now < until
+                           Application.DoEvents()
+                           Thread.Sleep(20)
+                       End While
+                   End Sub
+        For i = 1 To 2
+            loader.StartLoadYahooRealTimeData(New List(Of String) From {"AAPL"}, 1)
+            loader.StartYahooSnapShotData(New List(Of String) From {"IBM"}, 1)
+        Next
+        loader.AbortLoadRealTimeData()
+        loader.AbortSnapShotData()
+        pump(0.5)
+        Dim afterAbort = started
+
+        pump(3.5)
+        Assert.Equal(afterAbort, started)
+    End Sub
+
+    <Fact>
     Public Sub MsnSnapShot_Above20SymbolsGivesEveryTableInOrder()
         Dim loader As MainLoader = Nothing
         FirstRound(Sub(l) l.StartLoadMsnSnapShotData(Names(21), 0), loader)
@@ -113,7 +138,7 @@ Public Class RealTimeJobsTests
 
     <Fact>
     Public Sub YahooSnapShot_ChoosesTheQuoteTypeByPageAndKeepsASymbolWithoutTables()
-        Dim list = CType(FirstRound(Sub(l) l.StartYahooSnapShotData(New List(Of String) From {"AAPL", "^GSPC", "SPY", "NO_SUCH"}, 0)), ArrayList)
+        Dim list = CType(FirstRound(Sub(l) l.StartYahooSnapShotData(New List(Of String) From {"AAPL", "^GSPC", "SPY", "NO_SUCH", "EURcurrency", "GC=F"}, 0)), ArrayList)
 
         Dim data = list.Cast(Of YahooSnapShotData).ToDictionary(Function(d) d.TickerName)
         Assert.Equal({Enums.QuoteType.Stock, Enums.QuoteType.Index, Enums.QuoteType.ETF}, {data("AAPL").QuoteType, data("^GSPC").QuoteType, data("SPY").QuoteType})
@@ -122,6 +147,17 @@ Public Class RealTimeJobsTests
         Assert.Equal(New Quote("^GSPC").Low.ToString("0.00") & " - " & New Quote("^GSPC").High.ToString("0.00"), index.DaysRange)
         Assert.Equal({New Quote("SPY").Last, New Quote("SPY").PrevClose}, {etf.Last, etf.Nav})
         Assert.Null(data("NO_SUCH").Quote)
+
+        ' Each row goes to its own field: Beta, previous close, day's range, volume and average volume.
+        Dim range = Function(q As Quote) q.Low.ToString("0.00") & " - " & q.High.ToString("0.00")
+        Dim spy As New Quote("SPY"), eur As New Quote("EURcurrency"), gold As New Quote("GC=F")
+        Assert.Equal(Math.Round(New Quote("AAPL").Last / New Quote("AAPL").PrevClose, 2), stock.Beta)
+        Assert.Equal({spy.PrevClose, spy.Volume, spy.Volume * 9 \ 10}, {etf.PreviousClose, etf.Volume, etf.AvgVolume})
+        Assert.Equal(range(spy), etf.DaysRange)
+        Dim currency = CType(data("EURCURRENCY").Quote, SnapShotCurrency), commodity = CType(data("GC=F").Quote, SnapShotCommodity)
+        Assert.Equal(eur.PrevClose, currency.PrevClose)
+        Assert.Equal({range(eur), range(gold)}, {currency.DaysRange, commodity.DaysRange})
+        Assert.Equal({gold.PrevClose, gold.Volume}, {commodity.PrevSettlement, commodity.Volume})
     End Sub
 
     <Fact>
@@ -133,6 +169,27 @@ Public Class RealTimeJobsTests
         Assert.Equal({q.Last, q.High, q.PrevClose, q.Change, q.Volume * 9 \ 10}, {stock.Last, stock.High, stock.PreviousClose, stock.Change, stock.AvgVolume})
         Assert.Equal(q.MarketCap, stock.MarketCap)
         Assert.Equal(Date.UtcNow.Date, stock.TradeTime.ToUniversalTime().Date)
+    End Sub
+
+    <Fact>
+    Public Sub YahooSnapShot_AStartAgainDoesNotResendARequestInFlight()
+        Dim silent As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        silent.Start()
+        WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", CType(silent.LocalEndpoint, IPEndPoint).Port)
+        Try
+            Dim loader As New MainLoader
+            loader.StartYahooSnapShotData(New List(Of String) From {"IBM"}, 0)
+            Using first = silent.AcceptTcpClient()
+                first.GetStream().Read(New Byte(4095) {}, 0, 4096)
+                loader.StartYahooSnapShotData(New List(Of String) From {"IBM"}, 0)
+                Dim second = silent.AcceptTcpClientAsync()
+                Assert.False(second.Wait(2000), "the request in flight was sent again")
+                loader.AbortSnapShotData()
+            End Using
+        Finally
+            silent.Stop()
+            WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", Server.Port)
+        End Try
     End Sub
 
     <Fact>

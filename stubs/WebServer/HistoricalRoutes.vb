@@ -24,10 +24,7 @@ Public Module HistoricalRoutes
                 Return Csv(request.Field("s"), ParseDate(request.Field("a"), "MMM d, yyyy"), ParseDate(request.Field("b"), "MMM d, yyyy"),
                            request.Field("g"), AddressOf GoogleRow, "Date,Open,High,Low,Close,Volume")
             Case "pfin.msn.com"
-                ' The symbol comes as "symbol:XYZ", the first part of the query.
-                Dim symbol = Uri.UnescapeDataString(request.Url.Query.TrimStart("?"c).Split("&"c)(0))
-                If Not symbol.StartsWith("symbol:") Then Return Nothing
-                Return Csv(symbol.Substring(7), ParseDate(request.Field("startDate"), "yyyyMMdd"), ParseDate(request.Field("endDate"), "yyyyMMdd"),
+                Return Csv(request.Field("symbol"), ParseDate(request.Field("startDate"), "yyyyMMdd"), ParseDate(request.Field("endDate"), "yyyyMMdd"),
                            "d", AddressOf PifinRow, "Date" & vbTab & "Open" & vbTab & "High" & vbTab & "Low" & vbTab & "Close" & vbTab & "Volume" & vbTab & "OpenInterest")
         End Select
         Return Nothing

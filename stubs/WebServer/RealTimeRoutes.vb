@@ -120,7 +120,7 @@ Public Module RealTimeRoutes
         ElseIf symbol.EndsWith("=F") Then
             left = LinkRow("Open:", Fmt(q.Open)) & LinkRow("Last Settlement:", Fmt(q.PrevClose)) & LinkRow("Bid:", Fmt(q.Bid)) & LinkRow("Ask:", Fmt(q.Ask)) &
                 Link("/q/fc?s=Contracts&amp;c=" & symbol, "Contracts")
-            right = LinkRow("Volume:", q.Volume.ToString()) & LinkRow("Open Interest:", (q.Volume \ 10).ToString()) &
+            right = AlignRange("Day's Range:", q) & LinkRow("Volume:", q.Volume.ToString()) & LinkRow("Open Interest:", (q.Volume \ 10).ToString()) &
                 LinkRow("Exp. Date:", Date.Today.AddMonths(1).ToString("yyyy-MM-dd", Invariant))
         ElseIf Regex.IsMatch(symbol, "^[A-Z]{1,6}\d{6}[CP]\d{8}$") Then
             Dim code = Regex.Match(symbol, "(\d{6})[CP](\d{8})$")
@@ -131,19 +131,19 @@ Public Module RealTimeRoutes
             right = "<tr><th>Day's Range:</th>" & dayRange & "</tr><tr><th>Contract Range:</th><td><span class=""l"">" & Fmt(q.YearLow) &
                 "</span> - <span class=""h"">" & Fmt(q.YearHigh) & "</span></td></tr>" & Row("Volume:", q.Volume.ToString()) & Row("Open Interest:", (q.Volume \ 10).ToString())
         ElseIf symbol.Contains("currency") Then
-            left = LinkRow("Bid:", Fmt(q.Bid)) & LinkRow("Ask:", Fmt(q.Ask)) & LinkRow("Open:", Fmt(q.Open))
-            right = LinkRow("52 Weeks Range:", Fmt(q.YearLow), Fmt(q.YearHigh))
+            left = LinkRow("Prev Close:", Fmt(q.PrevClose)) & LinkRow("Bid:", Fmt(q.Bid)) & LinkRow("Ask:", Fmt(q.Ask)) & LinkRow("Open:", Fmt(q.Open))
+            right = AlignRange("Day's Range:", q) & LinkRow("52 Weeks Range:", Fmt(q.YearLow), Fmt(q.YearHigh))
         ElseIf Regex.IsMatch(symbol, "^[A-Z]{4}X$") Then
             left = Row("Prev Close:", Fmt(q.PrevClose)) & Row("YTD Return:", q.PercentChange)
             right = Row("Net Assets:", q.MarketCap) & Row("Yield:", Fmt(q.Eps / 10) & "%")
         ElseIf Regex.IsMatch(symbol, "^[A-Z]{3}$") Then
-            left = LinkRow("Open:", Fmt(q.Open)) & LinkRow("Bid:", Fmt(q.Bid), "100") & LinkRow("Ask:", Fmt(q.Ask), "100") & LinkRow("NAV:", Fmt(q.PrevClose)) &
+            left = LinkRow("Prev Close:", Fmt(q.PrevClose)) & LinkRow("Open:", Fmt(q.Open)) & LinkRow("Bid:", Fmt(q.Bid), "100") & LinkRow("Ask:", Fmt(q.Ask), "100") & LinkRow("NAV:", Fmt(q.PrevClose)) &
                 LinkRow("Net Assets:", q.MarketCap) & LinkRow("YTD Return:", q.PercentChange) & Link("/q/pr?s=" & symbol, "Profile")
-            right = LinkRow("Volume:", q.Volume.ToString()) & LinkRow("52 Weeks Range:", Fmt(q.YearLow), Fmt(q.YearHigh)) &
-                LinkRow("P/E (ttm):", Fmt(q.Pe)) & LinkRow("Yield (ttm):", Fmt(q.Eps / 10) & "%")
+            right = AlignRange("Day's Range:", q) & LinkRow("Volume:", q.Volume.ToString()) & LinkRow("52 Weeks Range:", Fmt(q.YearLow), Fmt(q.YearHigh)) &
+                LinkRow("A/D Vol (3m):", (q.Volume * 9 \ 10).ToString()) & LinkRow("P/E (ttm):", Fmt(q.Pe)) & LinkRow("Yield (ttm):", Fmt(q.Eps / 10) & "%")
         Else
             left = Row("Prev Close:", Fmt(q.PrevClose)) & Row("Open:", Fmt(q.Open)) & Row("Bid:", Fmt(q.Bid), "100") & Row("Ask:", Fmt(q.Ask), "100") &
-                Row("1y Target Est:", Fmt(q.YearHigh)) & Link("http://finance.yahoo.com/q/pr?s=" & symbol, "Profile")
+                Row("1y Target Est:", Fmt(q.YearHigh)) & Row("Beta:", Fmt(Math.Round(q.Last / q.PrevClose, 2))) & Link("http://finance.yahoo.com/q/pr?s=" & symbol, "Profile")
             ' Sm197172649 is the placeholder of the hidden label SnapShotStock reads the EPS under.
             right = "<tr><th>Day's Range:</th>" & dayRange & "</tr>" & Row("52wk Range:", Fmt(q.YearLow), Fmt(q.YearHigh)) & Row("Volume:", q.Volume.ToString()) &
                 Row("Avg Vol (3m):", (q.Volume * 9 \ 10).ToString()) & Row("Market Cap:", q.MarketCap) & Row("P/E (ttm):", Fmt(q.Pe)) &
@@ -179,6 +179,11 @@ Public Module RealTimeRoutes
     ''' <summary>A row labelled by a link, as the commodity, ETF and currency pages have them.</summary>
     Private Function LinkRow(label As String, ParamArray values As String()) As String
         Return Row("<a href=""#"">" & label & "</a>", values)
+    End Function
+
+    ''' <summary>The day's range row of the link-labelled pages: low and high in cells with an align attribute.</summary>
+    Private Function AlignRange(label As String, q As Quote) As String
+        Return "<tr><th><a href=""#"">" & label & "</a></th><td><span align=""right"">" & Fmt(q.Low) & "</span> - <span align=""right"">" & Fmt(q.High) & "</span></td></tr>"
     End Function
 
     ''' <summary>A row holding only a link: the links by which the parser tells the kind of quote.</summary>

@@ -533,22 +533,22 @@ Namespace Api.Data
             ' The date is set before any length check, so a one-field row still gives a date while
             ' bid, ask, size and volume keep their defaults.
             _stockDate = StockDateToDate(values(0))
-            If values.Length <= 1 Then
+            If values.Length <= 2 Then
                 Return
             End If
             _bid = ToNumber(values(2))
-            If values.Length <= 3 Then
+            If values.Length <= 4 Then
                 Return
             End If
             _ask = ToNumber(values(4))
-            If values.Length <= 5 Then
+            If values.Length <= 6 Then
                 Return
             End If
             ' A field 6 that contains ChrW(57) is not taken as size, and _size stays String.Empty.
             If Not values(6).Contains(ChrW(57)) Then
                 _size = values(6)
             End If
-            If values.Length <= 7 Then
+            If values.Length <= 8 Then
                 Return
             End If
             _volume = ToNumber(values(8))

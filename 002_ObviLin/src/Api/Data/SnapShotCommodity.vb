@@ -63,7 +63,7 @@ Namespace Api.Data
                         If a.Text.Contains("Open") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD)(0), HtmlElement)
                             _Open = MyBase.GetNumberValue(td)
-                        ElseIf a.Text.Contains("Last Settlement") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD_UPPER).Count > 0 Then
+                        ElseIf a.Text.Contains("Last Settlement") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD_UPPER, True).Count > 0 Then
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD_UPPER, True)(0), HtmlElement)
                             prevSettlementValue = MyBase.GetNumberValue(td)
                         ElseIf a.Text.Contains("Bid") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD_UPPER, True).Count > 0 Then
@@ -85,7 +85,7 @@ Namespace Api.Data
 
                     If a IsNot Nothing Then
 
-                        If a.Text.Contains("Volume") And DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align").Count > 1 Then
+                        If a.Text.Contains("Day's Range") And DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align").Count > 1 Then
                             Dim alignItem = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align")(0), HtmlElement)
                             Dim cAlignItem = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align")(1), HtmlElement)
                             daysRangeValue = MyBase.GetQuoteRangeValue(alignItem, cAlignItem)

@@ -58,7 +58,7 @@ Namespace Api.Data
                         ElseIf a.Text.Contains("Ask") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD_UPPER, True).Count > 0 Then
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD_UPPER, True)(0), HtmlElement)
                             askValue = MyBase.GetNumberValue(td)
-                        ElseIf a.Text.Contains("Volume") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
+                        ElseIf a.Text.Contains("Prev Close") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD)(0), HtmlElement)
                             prevCloseValue = MyBase.GetNumberValue(td)
                         ElseIf a.Text.Contains("Open") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
@@ -78,7 +78,7 @@ Namespace Api.Data
                     Dim a = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_A)(0), HtmlElement)
 
                     If a IsNot Nothing Then
-                        If a.Text.Contains("Volume") And DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align").Count > 1 Then
+                        If a.Text.Contains("Day's Range") And DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align").Count > 1 Then
                             Dim alignItem = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align")(0), HtmlElement)
                             Dim cAlignItem = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align")(1), HtmlElement)
                             daysRangeValue = MyBase.GetQuoteRangeValue(alignItem, cAlignItem)

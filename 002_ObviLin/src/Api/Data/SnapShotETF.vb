@@ -145,7 +145,7 @@ Namespace Api.Data
                     Dim a = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_A)(0), HtmlElement)
 
                     If a IsNot Nothing Then
-                        If a.Text.Contains("Volume") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
+                        If a.Text.Contains("Prev Close") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD)(0), HtmlElement)
                             previousCloseValue = MyBase.GetNumberValue(td)
                         ElseIf a.Text.Contains("Open") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
@@ -191,7 +191,7 @@ Namespace Api.Data
                     Dim a = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_A)(0), HtmlElement)
 
                     If a IsNot Nothing Then
-                        If a.Text.Contains("Volume") And DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align").Count > 1 Then
+                        If a.Text.Contains("Day's Range") And DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align").Count > 1 Then
                             Dim alignItem = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align")(0), HtmlElement)
                             Dim cAlignItem = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByAttributeName("align")(1), HtmlElement)
                             daysRangeValue = MyBase.GetQuoteRangeValue(alignItem, cAlignItem)
@@ -199,7 +199,7 @@ Namespace Api.Data
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD_UPPER, True)(0), HtmlElement)
                             Dim cTd = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD_UPPER, True)(1), HtmlElement)
                             fiftyTwoWeekRangeValue = MyBase.GetQuoteRangeValue(td, cTd)
-                        ElseIf a.Text.Contains("Vol") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD_UPPER, True).Count > 0 Then
+                        ElseIf a.Text.Contains("Volume") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD_UPPER, True).Count > 0 Then
 
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD_UPPER, True)(0), HtmlElement)
                             volumeValue = MyBase.GetNumberValue(td)

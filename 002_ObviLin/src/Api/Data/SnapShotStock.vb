@@ -245,7 +245,7 @@ Namespace Api.Data
                     ElseIf columnLabel.Text.Contains("1y Target Est") And DirectCast(node, HtmlElement).Nodes.FindByName("TD").Count > 0 Then
                         Dim element = DirectCast(DirectCast(node, HtmlElement).Nodes.FindByName("TD")(0), HtmlElement)
                         oneYearTargetPriceValue = GetValue(element)
-                    ElseIf columnLabel.Text.Contains("EPS") And DirectCast(node, HtmlElement).Nodes.FindByName("TD").Count > 0 Then
+                    ElseIf columnLabel.Text.Contains("Beta") And DirectCast(node, HtmlElement).Nodes.FindByName("TD").Count > 0 Then
                         Dim element = DirectCast(DirectCast(node, HtmlElement).Nodes.FindByName("TD")(0), HtmlElement)
                         betaValue = GetNumberValue(element)
                     End If

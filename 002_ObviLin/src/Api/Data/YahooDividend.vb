@@ -19,13 +19,14 @@ Namespace Api.Data
 
         ''' <summary>
         ''' Parses one CSV line of date and amount, e.g. "2014-02-06,0.47" gives an amount of 0.47.
-        ''' A date that TryParse rejects leaves the default Date.
+        ''' A date that TryParse rejects leaves the default Date; a line without a comma (such as a
+        ''' blank one) leaves both defaults.
         ''' </summary>
         Public Sub New(ByRef str As String)
             Dim dataString As String = str
             Dim dividendDate As Date
             Dim array As String() = dataString.Split(","c)
-            If array.Length <= 0 Then
+            If array.Length <= 1 Then
                 Return
             End If
 
@@ -33,7 +34,6 @@ Namespace Api.Data
                 dividendDateValue = dividendDate
             End If
 
-            ' A line with no comma has a single field, so index 1 throws IndexOutOfRangeException.
             dividendValue = Utils.ToNumber(array(1))
         End Sub
 

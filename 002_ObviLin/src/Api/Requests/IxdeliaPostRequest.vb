@@ -46,7 +46,7 @@ Namespace Api.Requests
                         Request.Abort()
                     End If
                 Catch ex As WebException
-                    createRequest.Close()
+                    createRequest.Set()
                 Catch ex As ProtocolViolationException
                 End Try
             Finally
@@ -68,6 +68,7 @@ Namespace Api.Requests
                 If Request IsNot Nothing Then
                     Request.Abort()
                 End If
+                createRequest.Set()
             End Try
         End Sub
 

@@ -37,7 +37,7 @@ Public Class LoadPIFINHistoricalDataRequest
 
         ' Both dates use the yyyyMMdd format, so 5 March 2012 becomes 20120305. Any time of day is
         ' dropped.
-        stringBuilder.Append(PFINServer).Append("?symbol:").Append(SymbolName).Append("&startDate=").Append(_startDate.ToString("yyyyMMdd")).Append("&endDate=").Append(_endDate.ToString("yyyyMMdd"))
+        stringBuilder.Append(PFINServer).Append("?symbol=").Append(SymbolName).Append("&startDate=").Append(_startDate.ToString("yyyyMMdd")).Append("&endDate=").Append(_endDate.ToString("yyyyMMdd"))
 
         Return stringBuilder.ToString()
     End Function
