@@ -287,6 +287,7 @@ Public Class BacktestingXLManager
                 '-выходные переменные
                 textStrategy = .TextNewStrategy
                 FormLocationValue = .FormLocationValue
+                .Dispose()
             End With
 
             ' Nothing means the chooser was closed without picking a template.
@@ -319,9 +320,10 @@ Public Class BacktestingXLManager
                     .StrategyCodeName = StrategyCodeName
                     'стартуем форму
                     .ShowDialog()
+                    .Dispose()
                 End With
             End If
-            ' The chooser is dropped after each run, so the next call creates a fresh one.
+            ' The chooser, disposed once closed, is dropped after each run, so the next call creates a fresh one.
             _ChoiceNewStrategyForm = Nothing
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, TitleProject)
@@ -577,6 +579,7 @@ badCell:
             Dim tRegKey As Microsoft.Win32.RegistryKey
             tRegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\BRAREREL\BacktestingXLPro\")
             Dim Value_Path As String = CStr(tRegKey.GetValue("Path"))
+            tRegKey.Close()
             If Not String.IsNullOrEmpty(Value_Path) Then FileNameIni = System.IO.Path.Combine(Value_Path, "Strategys.INI")
             LoadFileName = True
         Catch ex As Exception
@@ -641,7 +644,7 @@ badCell:
             For Each group In listGroups
                 ' A group's value is the text of all keys in its section joined line by line, in
                 ' key order. For example, keys a=X and b=Y give "X" & vbNewLine & "Y" & vbNewLine.
-                Dim ListPurposes As String() = Split(IniFile.INIRead(group), vbNullChar)
+                Dim ListPurposes As String() = Split(IniFile.INIRead(group).TrimEnd(ChrW(0)), vbNullChar)
                 Dim StringPurposes As String = Nothing
                 For Each itemPurposes In ListPurposes
                     Dim listnames As String = Nothing

@@ -79,7 +79,7 @@ Public Class ChoiceNewStrategyForm
                 ' Templates must be loaded before SelectedIndex is set, because the combo box
                 ' holds no items until then. Setting the index also fires the preview handler.
                 LoadAllTemplateStrategyRTFFormat()
-                If .ComboBoxTemplatesStrategy < 0 Then
+                If .ComboBoxTemplatesStrategy < 0 Or .ComboBoxTemplatesStrategy >= ComboBoxTemplatesStrategy.Items.Count Then
                     ComboBoxTemplatesStrategy.SelectedIndex = 0
                 Else
                     ComboBoxTemplatesStrategy.SelectedIndex = .ComboBoxTemplatesStrategy

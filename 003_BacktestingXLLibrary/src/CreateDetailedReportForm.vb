@@ -616,7 +616,7 @@ Public Class CreateDetailedReportForm
                 Next IndexRowStrategy
 
                 'Проверяем поиск объекта.
-                If Line.Length > Len("StrategyName") Then
+                If Len(Line) > Len("StrategyName") Then
                     ' Takes the text between the first two double quotes on the line. For the line
                     ' StrategyName = "Trend", the quotes are at positions 16 and 22, so Mid(Line,
                     ' 17, 5) gives "Trend". A line with no quotes gives a negative length, Mid
@@ -626,7 +626,7 @@ Public Class CreateDetailedReportForm
 
                 ' An empty quoted name, as in StrategyName = "", falls back to the code name, for
                 ' example "Strategy07".
-                If ResultText.Length = 0 Then
+                If Len(ResultText) = 0 Then
                     ResultText = StrategyCodeName
                 End If
 

@@ -262,6 +262,7 @@ Public Class EditManagerForm
                 ' The dialog is modal, so its result is read only after it closes.
                 .ShowDialog()
                 textIFCommand = .TextIFCommand
+                .Dispose()
             End With
 
             'если нужно здесь выполняется код и добавление текста
@@ -372,6 +373,7 @@ Public Class EditManagerForm
                 .OperandList = listConst
                 .ShowDialog()
                 textCommand = .TextCommand
+                .Dispose()
             End With
 
             AddTextToRichTextBox(textCommand)

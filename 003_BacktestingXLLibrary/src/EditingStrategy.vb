@@ -132,7 +132,7 @@ Public Class EditingStrategy
                 astr = " " & oExcel.Workbooks(i).Name
                 cmbx.AddItem(astr)
                 If oExcel.Workbooks(i).Name = EditingStrategy.StrategyWorkBook Then
-                    impr = i
+                    impr = cmbx.ListCount
                 End If
             End If
         Next i

@@ -171,8 +171,8 @@ Public Class SettingsForm
         ' differs from the current one. A restore that leaves a box unchanged would otherwise skip
         ' them.
         EnableNumericUpDownDoNotLimitShortsPositions()
-        ' Each NumericUpDown enable call runs after its positions call, so the do-not-limit box
-        ' has the last word on the limit control's Enabled state. It also sets Value to 1 or
+        ' Each NumericUpDown enable call runs after its positions call and leaves the limit control
+        ' enabled only for a side that is on with its do-not-limit box unticked. It also sets Value to 1 or
         ' MaxLimitPositions, so a limit saved with the box unticked is put back after it.
         EnableLongsPozitions()
         EnableNumericUpDownDoNotLimitLongPositions()
@@ -291,6 +291,12 @@ Public Class SettingsForm
         If Not CheckTextBox(Me.TextBoxAdjClose, Me.LabelAdjClose) Then
             Exit Sub
         End If
+        If Not CheckNumberBox(Me.TextBoxCommissions, Me.LabelCommissions) Then
+            Exit Sub
+        End If
+        If Not CheckNumberBox(Me.TextBoxInitialCapital, Me.LabelInitialCapital) Then
+            Exit Sub
+        End If
 
         SaveAppSettings()
         Me.Close()
@@ -314,6 +320,20 @@ Public Class SettingsForm
 
         Return StrValueReturn
 
+    End Function
+
+    ''' <summary>
+    ''' Commissions and initial capital are saved as numbers: an empty or non-numeric box shows
+    ''' the field's error on the first tab and blocks the save.
+    ''' </summary>
+    Private Function CheckNumberBox(ByRef FieldTextBox As TextBox, ByRef FielfLabel As Label) As Boolean
+        If IsNumeric(FieldTextBox.Text) Then
+            Me.ErrorProvider.SetError(FieldTextBox, String.Empty)
+            Return True
+        End If
+        Me.TabControl1.SelectedTab = TabPage1
+        Me.ErrorProvider.SetError(FieldTextBox, Replace(BacktestingXLManager.TextErrorField, "TEXTREPLICATE", FielfLabel.Text))
+        Return False
     End Function
 
     Private Sub btnRestoreDefaultSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRestoreDefaultSettings.Click
@@ -374,9 +394,10 @@ Public Class SettingsForm
     Private Sub EnableNumericUpDownDoNotLimitLongPositions()
         With NumericUpDownDoNotLimitLongPositions
             If Not Me.CheckBoxDoNotLimitLongPositions.Checked Then
-                ' 1 is the control's Minimum, the smallest limit that can be entered.
+                ' 1 is the control's Minimum, the smallest limit that can be entered. The limit
+                ' stays disabled while longs are off.
                 .Value = 1
-                .Enabled = True
+                .Enabled = Me.CheckBoxLongs.Checked
             Else
                 ' MaxLimitPositions must stay equal to the designer Maximum of both limit controls
                 ' (9999). A larger value would make this assignment throw
@@ -395,7 +416,7 @@ Public Class SettingsForm
         With NumericUpDownDoNotLimitShortPositions
             If Not Me.CheckBoxDoNotLimitShortPositions.Checked Then
                 .Value = 1
-                .Enabled = True
+                .Enabled = Me.CheckBoxShorts.Checked
             Else
                 .Value = MaxLimitPositions
                 .Enabled = False

@@ -102,7 +102,7 @@ Public Class VBECmdHandler
         objCmdCtrlBarCtrl.OnAction = CtrlOnAction
 
         ' Hooks this handler's Click to the new control through the WithEvents field.
-        objVBECmdHandler.EvtHandler = objVBE.Events(objCmdCtrlBarCtrl)
+        objVBECmdHandler.EvtHandler = objVBE.Events.CommandBarEvents(objCmdCtrlBarCtrl)
         objCmdCtrlBar.Visible = True
 
         ' Holding the handler here keeps its event hookup alive.

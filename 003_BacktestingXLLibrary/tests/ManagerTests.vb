@@ -89,7 +89,7 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
-    Public Sub Settings_EmptyHeaderBlocksSaveWithItsError()
+    Public Sub Settings_EmptyHeaderOrCapitalBlocksSaveWithItsError()
         Dim f = OpenSettings()
         Dim saved = Field(Of TextBox)(f, "TextBoxClose").Text
         Field(Of TextBox)(f, "TextBoxClose").Text = ""
@@ -100,6 +100,14 @@ Public Class ManagerTests
         Dim errors = CType(GetType(SettingsForm).GetProperty("ErrorProvider", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ErrorProvider)
         Assert.Equal("'""Close"" column header:' field is mandatory ", errors.GetError(Field(Of TextBox)(f, "TextBoxClose")))
         Assert.Equal("TabPage4", Field(Of TabControl)(f, "TabControl1").SelectedTab.Name)
+
+        ' Commissions must be a number as well; the error shows on the first tab.
+        Field(Of TextBox)(f, "TextBoxClose").Text = saved
+        Field(Of TextBox)(f, "TextBoxCommissions").Text = ""
+        Field(Of Button)(f, "ButtonSave").PerformClick()
+        Assert.False(f.IsDisposed)
+        Assert.Equal("'Commissions' field is mandatory ", errors.GetError(Field(Of TextBox)(f, "TextBoxCommissions")))
+        Assert.Equal("TabPage1", Field(Of TabControl)(f, "TabControl1").SelectedTab.Name)
         Field(Of Button)(f, "ButtonCancel").PerformClick()
         Assert.Equal(saved, SavedSettings()("HeadersClose"))
     End Sub

@@ -153,12 +153,15 @@ Public Class ReportTests
                                                       ran.Add("CreateDetailedReport")
                                                       Return Nothing
                                                   End Function
-        EditingStrategy.StrategyWorkBook = "Book1"
+        xl.Workbooks.Add().IsAddin = True
+        xl.Workbooks.Add()
+        EditingStrategy.StrategyWorkBook = "Book3"
         EditingStrategy.SetMyVBECommandBars()
         Dim bars = xl.VBE.CommandBars
         Assert.False(bars("Standard").Visible)
         Assert.Equal({"AddStrategy", "SaveBook", "ChangeBook"}, bars("BacktestingXLCmds").Controls.Select(Function(c) c.OnAction))
-        Assert.Equal(" Book1", DirectCast(bars("BacktestingXLCmds").Controls(3), Microsoft.Office.Core.CommandBarComboBox).Text)
+        ' The add-in Book2 is not listed, so Book3 is the second entry.
+        Assert.Equal(" Book3", DirectCast(bars("BacktestingXLCmds").Controls(3), Microsoft.Office.Core.CommandBarComboBox).Text)
         bars("BacktestingXL").Controls(1).Execute()
         Assert.Equal({"CreateDetailedReport"}, ran)
         EditingStrategy.RestoreVBECommandBars()

@@ -154,6 +154,9 @@ Public Class StrategyEditorTests
         Dim sample = Join({"Sub Strategy01()", "      If CL > OP Then", "Buy", "", "   Else", "Again:  Sell", " End If", "End Sub"}, vbCrLf)
         Assert.Equal(Join({"", "Sub Strategy01()", "", "    If CL > OP Then", "", "        Buy", "    Else", "Again:", "        Sell", "    End If", "End Sub", ""}, vbCrLf),
                      formatter.RunFormatText(sample))
+        ' A Friend procedure, like a Public one, starts again at the first level below a blank line.
+        Assert.Equal(Join({"", "Friend Sub Helper()", "    Buy", "End Sub", ""}, vbCrLf),
+                     formatter.RunFormatText(Join({"Friend Sub Helper()", "Buy", "End Sub"}, vbCrLf)))
     End Sub
 
 End Class

@@ -197,6 +197,12 @@ Namespace Global.Microsoft.Office.Core
         ''' <summary>1-based; 0 when nothing is chosen.</summary>
         Public Property ListIndex As Integer
 
+        Public ReadOnly Property ListCount As Integer
+            Get
+                Return items.Count
+            End Get
+        End Property
+
         Public ReadOnly Property Text As String
             Get
                 Return If(ListIndex >= 1 AndAlso ListIndex <= items.Count, items(ListIndex - 1), "")

@@ -94,7 +94,7 @@ Namespace Global.Microsoft.Vbe.Interop
 
     ''' <summary>Hands out the event source of a command bar control: VBE.Events(control).</summary>
     Public Class Events
-        Default Public ReadOnly Property CommandBarEvents(CommandBarControl As Object) As CommandBarEvents
+        Public ReadOnly Property CommandBarEvents(CommandBarControl As Object) As CommandBarEvents
             Get
                 Dim source As New CommandBarEvents()
                 DirectCast(CommandBarControl, CommandBarControl).ClickSources.Add(source)
