@@ -33,11 +33,13 @@ Public Class AutoUpdate
                 MyHttpWebRequest.Method = "GET"
                 MyHttpWebRequest.UserAgent = "Read HTTP"
                 MyHttpWebRequest.Timeout = Timeout
-                Dim MyHttpWebResponse As WebResponse = MyHttpWebRequest.GetResponse()
-                Dim myReader As New StreamReader(MyHttpWebResponse.GetResponseStream())
-                strReply = myReader.ReadToEnd
-                myReader.Close()
-                MyHttpWebResponse.Close()
+                ' Using closes the response also when reading it fails.
+                Using MyHttpWebResponse As WebResponse = MyHttpWebRequest.GetResponse()
+                    Dim myReader As New StreamReader(MyHttpWebResponse.GetResponseStream())
+                    strReply = myReader.ReadToEnd
+                    myReader.Close()
+                    MyHttpWebResponse.Close()
+                End Using
                 MyHttpWebRequest = Nothing
             Catch ex As Exception
                 ErMessage = ex.Message
@@ -70,6 +72,7 @@ Public Class AutoUpdate
         Try
             Dim hRegKey As RegistryKey = Registry.CurrentUser.OpenSubKey(HKEYCU)
             Dim stringKeyValue As String = hRegKey.GetValue(KeyReestr)
+            hRegKey.Close()
             If Not String.IsNullOrEmpty(stringKeyValue) Then
                 result = stringKeyValue
             End If
@@ -226,6 +229,8 @@ Public Class AutoUpdate
                     End If
                 End If
             End If
+            ' Disposing the form also removes its handler from the runtime's static language event.
+            f.Dispose()
             f = Nothing
         Catch ex As Exception
 
