@@ -173,23 +173,15 @@ Public Class RealTimeJobsTests
 
     <Fact>
     Public Sub YahooSnapShot_AStartAgainDoesNotResendARequestInFlight()
-        Dim silent As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        silent.Start()
-        WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", CType(silent.LocalEndpoint, IPEndPoint).Port)
-        Try
-            Dim loader As New MainLoader
-            loader.StartYahooSnapShotData(New List(Of String) From {"IBM"}, 0)
-            Using first = silent.AcceptTcpClient()
-                first.GetStream().Read(New Byte(4095) {}, 0, 4096)
-                loader.StartYahooSnapShotData(New List(Of String) From {"IBM"}, 0)
-                Dim second = silent.AcceptTcpClientAsync()
-                Assert.False(second.Wait(2000), "the request in flight was sent again")
-                loader.AbortSnapShotData()
-            End Using
-        Finally
-            silent.Stop()
-            WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", Server.Port)
-        End Try
+        Dim symbols As New List(Of String) From {"IBM"}
+        ' The second start clears the Log; a resend of the pending request would log RequestStarted again.
+        Dim log = HistoricalJobsTests.AbortPending(Sub(l) l.StartYahooSnapShotData(symbols, 0),
+                                                   Sub(l)
+                                                       l.StartYahooSnapShotData(symbols, 0)
+                                                       Thread.Sleep(1000)
+                                                       l.AbortSnapShotData()
+                                                   End Sub)
+        Assert.DoesNotContain(Enums.LogEvent.RequestStarted, log.Select(Function(l) l.LogEvent))
     End Sub
 
     <Fact>
