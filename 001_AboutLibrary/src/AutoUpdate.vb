@@ -67,7 +67,7 @@ Public Class AutoUpdate
     ''' Returns Nothing when the key is missing, since OpenSubKey then returns Nothing and the
     ''' failure is caught. It also returns Nothing when the value is empty.
     ''' </summary>
-    Private Function ReadRegistr() As String
+    Private Function ReadRegistry() As String
         Dim result As String = Nothing
         Try
             Dim hRegKey As RegistryKey = Registry.CurrentUser.OpenSubKey(HKEYCU)
@@ -109,37 +109,37 @@ Public Class AutoUpdate
     Private Function AppUpdate() As Boolean
         Dim Result As Boolean = False
         Try
-            Dim NOLdo As Integer = 0
-            Dim NOLdi As Integer = 0
-            Dim NOLdr As Integer = 0
-            Dim NNLdo As Integer = 0
-            Dim NNLdi As Integer = 0
-            Dim NNLdr As Integer = 0
+            Dim CurrentMajor As Integer = 0
+            Dim CurrentMinor As Integer = 0
+            Dim CurrentBuild As Integer = 0
+            Dim NewMajor As Integer = 0
+            Dim NewMinor As Integer = 0
+            Dim NewBuild As Integer = 0
             Dim ar() As String
             ' A Nothing version is left as 0.0.0. A version with fewer than three parts, or a part
             ' CLng cannot convert, throws and the result stays False.
             If CurrentVersion IsNot Nothing Then
                 ar = Split(CurrentVersion, ".", 3)
-                NOLdo = CLng(ar(0))
-                NOLdi = CLng(ar(1))
-                NOLdr = CLng(ar(2))
+                CurrentMajor = CLng(ar(0))
+                CurrentMinor = CLng(ar(1))
+                CurrentBuild = CLng(ar(2))
             End If
             If NewVersion IsNot Nothing Then
                 ar = Split(NewVersion, ".", 3)
-                NNLdo = CLng(ar(0))
-                NNLdi = CLng(ar(1))
-                NNLdr = CLng(ar(2))
+                NewMajor = CLng(ar(0))
+                NewMinor = CLng(ar(1))
+                NewBuild = CLng(ar(2))
             End If
             ' Later parts count only when all earlier parts are equal. Equal versions give False.
-            If NNLdo > NOLdo Then
+            If NewMajor > CurrentMajor Then
                 Result = True
             Else
-                If NNLdo = NOLdo Then
-                    If NNLdi > NOLdi Then
+                If NewMajor = CurrentMajor Then
+                    If NewMinor > CurrentMinor Then
                         Result = True
                     Else
-                        If NNLdi = NOLdi Then
-                            If NNLdr > NOLdr Then
+                        If NewMinor = CurrentMinor Then
+                            If NewBuild > CurrentBuild Then
                                 Result = True
                             End If
                         End If
@@ -162,7 +162,7 @@ Public Class AutoUpdate
     ''' </summary>
     Public Sub RunAutoupdate(ByRef CheckBoxAutomatically As Boolean, Optional ByRef Shown As Boolean = False)
         Try
-            CurrentVersion = ReadRegistr()
+            CurrentVersion = ReadRegistry()
             NewVersion = ReadVersionString()
             Dim f As New AutoupdateForm
             If Shown Then
