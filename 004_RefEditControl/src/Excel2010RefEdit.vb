@@ -56,9 +56,9 @@ Partial Public Class Excel2010RefEdit
     ''' Can be called from a thread other than the one that created the control, so it uses Invoke
     ''' to update the text box on the control's own thread.
     ''' </summary>
-    Private Sub WriteHeader(ByVal value As String)
+    Private Sub WriteAddress(ByVal value As String)
         If Me.InvokeRequired Then
-            Dim x As New WriteData(AddressOf WriteHeader)
+            Dim x As New WriteData(AddressOf WriteAddress)
             Me.Invoke(x, New Object() {(value)})
         Else
             Me.txtAddress.Text = value
@@ -172,16 +172,16 @@ Partial Public Class Excel2010RefEdit
     ''' </summary>
     Private Sub SheetSelectionChange(ByVal sh As Object, ByVal target As Excel.Range)
         If Visible Then
-            Dim sSheet As String = Nothing
-            ' sSheet stays Nothing when the sheet name is off. Concatenating Nothing adds no text,
+            Dim sAddress As String = Nothing
+            ' sAddress starts as Nothing when the sheet name is off. Concatenating Nothing adds no text,
             ' so only the address remains.
-            If SheetAddRange Then sSheet = String.Concat("'", target.Worksheet.Name, "'!")
+            If SheetAddRange Then sAddress = String.Concat("'", target.Worksheet.Name, "'!")
             If Not ViewRangeAll Then
-                sSheet = sSheet & target.Cells(1, 1).Address(AddressRangeAbsoluteValue, AddressRangeAbsoluteValue)
+                sAddress = sAddress & target.Cells(1, 1).Address(AddressRangeAbsoluteValue, AddressRangeAbsoluteValue)
             Else
-                sSheet = String.Concat(sSheet, target.Address(AddressRangeAbsoluteValue, AddressRangeAbsoluteValue))
+                sAddress = String.Concat(sAddress, target.Address(AddressRangeAbsoluteValue, AddressRangeAbsoluteValue))
             End If
-            WriteHeader(sSheet)
+            WriteAddress(sAddress)
             NAR(target)
         End If
     End Sub
