@@ -106,7 +106,7 @@ Public Class AutoUpdate
     ''' where a string comparison would say otherwise. Example: current 2.5.9 against new 2.6.0
     ''' gives True, because the first parts are equal and 6 &gt; 5.
     ''' </summary>
-    Private Function AppUpdate() As Boolean
+    Private Function IsNewVersionNewer() As Boolean
         Dim Result As Boolean = False
         Try
             Dim CurrentMajor As Integer = 0
@@ -171,10 +171,10 @@ Public Class AutoUpdate
                     .CheckBoxAutomatically.Checked = CheckBoxAutomatically
                     .URLHomeDownload = URLHomeDownload
                     .URLHomeNews = URLHomeNews
-                    ' Both versions are needed here, because AppUpdate treats a missing one as
+                    ' Both versions are needed here, because IsNewVersionNewer treats a missing one as
                     ' 0.0.0.
                     If CurrentVersion IsNot Nothing And NewVersion IsNot Nothing Then
-                        If AppUpdate() Then
+                        If IsNewVersionNewer() Then
                             .lblInfo.Text = vbNewLine & TextLookup.TranslateString(17, "New version: ") & NewVersion & _
                                 TextLookup.TranslateString(18, " - a new version is ready for download.") & _
                                 vbNewLine & vbNewLine & TextLookup.TranslateString(19, "Click Download to open the download page") & _
@@ -210,7 +210,7 @@ Public Class AutoUpdate
             Else
                 If CheckBoxAutomatically Then
                     If CurrentVersion IsNot Nothing And NewVersion IsNot Nothing Then
-                        If AppUpdate() Then
+                        If IsNewVersionNewer() Then
                             With f
                                 .Text = NameProduct & TextLookup.TranslateString(16, " Autoupdate")
                                 .CheckBoxAutomatically.Checked = CheckBoxAutomatically
