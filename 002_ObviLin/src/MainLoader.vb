@@ -410,7 +410,7 @@ Public Class MainLoader
     Private Sub OnMsnSnapShotLoadTimerTick(ByVal sender As Object, ByVal e As EventArgs)
         If _isComplexMsnSnapShotRequest Then
             If Not _isMsnRequestFinishedComplex Then
-                _manager.AbortMnsRequests()
+                _manager.AbortMsnRequests()
                 RaiseEvent OnRequestFinished(New LoadMnsShapShotDataRequest(_manager, New List(Of String)))
                 _isMsnRequestFinishedComplex = True
                 _msnRequestFinishCount = 0
@@ -421,7 +421,7 @@ Public Class MainLoader
             _isMsnRequestFinishedComplex = False
             _manager.Log.Clear()
             If _manager.IsInternetAvailable Then
-                _manager.QueueMnsRequests(_msnSymbolGroups)
+                _manager.QueueMsnRequests(_msnSymbolGroups)
             Else
                 _manager.Log.AddRecord(Now, String.Empty, Enums.LogEvent.NoConnection)
                 RaiseEvent OnComputerHasNoInternetConnection()
@@ -434,7 +434,7 @@ Public Class MainLoader
                 CreateMsnSnapShotDataLoadTimer()
             End If
             If _manager.IsInternetAvailable Then
-                _manager.RequestMnsSnapShotData(_msnSymbols)
+                _manager.RequestMsnSnapShotData(_msnSymbols)
             Else
                 _manager.Log.AddRecord(Now, String.Empty, Enums.LogEvent.NoConnection)
                 RaiseEvent OnComputerHasNoInternetConnection()
@@ -1024,10 +1024,10 @@ Public Class MainLoader
                 _isComplexMsnSnapShotRequest = True
                 _msnSymbolGroups = CreateRequestArrays(symbols, 20)
                 _msnRequestCountComplex = _msnSymbolGroups.Count
-                _manager.QueueMnsRequests(_msnSymbolGroups)
+                _manager.QueueMsnRequests(_msnSymbolGroups)
             Else
                 _isComplexMsnSnapShotRequest = False
-                _manager.RequestMnsSnapShotData(_msnSymbols)
+                _manager.RequestMsnSnapShotData(_msnSymbols)
             End If
             KillMsnSnapShotDataLoadTimer()
             If _rtRequestInterval <> 0 Then
@@ -1142,9 +1142,9 @@ Public Class MainLoader
         ' Batched and single Msn requests are likewise aborted through different manager calls,
         ' chosen by the mode of the last start.
         If _isComplexMsnSnapShotRequest Then
-            _manager.AbortMnsRequests()
+            _manager.AbortMsnRequests()
         Else
-            _manager.AbortMnsSnapShotRequest()
+            _manager.AbortMsnSnapShotRequest()
         End If
         KillMsnSnapShotDataLoadTimer()
     End Sub

@@ -12,11 +12,11 @@ Public Class Manager
     Private _GoogleSnapShotDataRequest As Api.Requests.LoadGoogleSnapShotDataRequest
     Private _OptionExpirationDatesRequest As Api.Requests.LoadOptionExpirationDatesRequest
     Private _YahooOptionsDataRequest As Api.Requests.LoadYahooOptionsDataRequest
-    Private _MnsShapShotDataRequest As Api.Requests.LoadMnsShapShotDataRequest
+    Private _MsnSnapShotDataRequest As Api.Requests.LoadMnsShapShotDataRequest
     Private ReadOnly ECNRealTimeDataComponents As New Hashtable
     Private ReadOnly YahooSnapShotDataComponents As New Hashtable
     Private ReadOnly YahooRealTimeDataRequests As New Hashtable
-    Private ReadOnly MnsShapShotDataRequests As New Hashtable
+    Private ReadOnly MsnSnapShotDataRequests As New Hashtable
     ''' <summary>
     ''' Milliseconds. Used only by StartWebRequest.
     ''' </summary>
@@ -225,32 +225,32 @@ Public Class Manager
         StartThread(AddressOf DoLoadYahooRealTimeData)
     End Sub
 
-    Friend Sub RequestMnsSnapShotData(ByRef symbolsList As IEnumerable(Of String))
-        If (_MnsShapShotDataRequest IsNot Nothing) Then
-            If (_MnsShapShotDataRequest.AlreadyComplete) Then
-                _MnsShapShotDataRequest.AbortWebRequest()
-                _MnsShapShotDataRequest = Nothing
+    Friend Sub RequestMsnSnapShotData(ByRef symbolsList As IEnumerable(Of String))
+        If (_MsnSnapShotDataRequest IsNot Nothing) Then
+            If (_MsnSnapShotDataRequest.AlreadyComplete) Then
+                _MsnSnapShotDataRequest.AbortWebRequest()
+                _MsnSnapShotDataRequest = Nothing
             End If
         End If
-        _MnsShapShotDataRequest = New Api.Requests.LoadMnsShapShotDataRequest(Me, symbolsList)
-        StartThread(AddressOf DoLoadMnsShapShotData)
+        _MsnSnapShotDataRequest = New Api.Requests.LoadMnsShapShotDataRequest(Me, symbolsList)
+        StartThread(AddressOf DoLoadMsnSnapShotData)
     End Sub
 
-    Friend Sub QueueMnsRequests(ByRef symbolsListList As List(Of List(Of String)))
-        SyncLock MnsShapShotDataRequests.SyncRoot
+    Friend Sub QueueMsnRequests(ByRef symbolsListList As List(Of List(Of String)))
+        SyncLock MsnSnapShotDataRequests.SyncRoot
             For Each symbolList As List(Of String) In symbolsListList
                 Dim Request As New Api.Requests.LoadMnsShapShotDataRequest(Me, symbolList)
                 ' A request whose SymbolsList key is already present is dropped, not replaced. Entries
-                ' stay until AbortMnsRequests clears the table.
-                If Not MnsShapShotDataRequests.Contains(Request.SymbolsList) Then
-                    MnsShapShotDataRequests.Add(Request.SymbolsList, Request)
+                ' stay until AbortMsnRequests clears the table.
+                If Not MsnSnapShotDataRequests.Contains(Request.SymbolsList) Then
+                    MsnSnapShotDataRequests.Add(Request.SymbolsList, Request)
                 End If
             Next
         End SyncLock
 
         ' The started thread sends every request in the table, including ones queued by earlier
         ' calls that were never cleared.
-        StartThread(AddressOf DoLoadMnsShapShotDataList)
+        StartThread(AddressOf DoLoadMsnSnapShotDataList)
 
     End Sub
 
@@ -471,21 +471,21 @@ Public Class Manager
         _OptionExpirationDatesRequest = Nothing
     End Sub
 
-    Private Sub DoLoadMnsShapShotData()
-        Dim request = _MnsShapShotDataRequest
+    Private Sub DoLoadMsnSnapShotData()
+        Dim request = _MsnSnapShotDataRequest
         If (request IsNot Nothing) Then
             StartWebRequest(request)
             request.DoneExecuting.WaitOne()
-            Interlocked.CompareExchange(_MnsShapShotDataRequest, Nothing, request)
+            Interlocked.CompareExchange(_MsnSnapShotDataRequest, Nothing, request)
         End If
     End Sub
 
-    Private Sub DoLoadMnsShapShotDataList()
-        SyncLock MnsShapShotDataRequests.SyncRoot
-            Dim MnsShapShotDataListEnumerator As System.Collections.IDictionaryEnumerator = MnsShapShotDataRequests.GetEnumerator()
+    Private Sub DoLoadMsnSnapShotDataList()
+        SyncLock MsnSnapShotDataRequests.SyncRoot
+            Dim MsnSnapShotDataListEnumerator As System.Collections.IDictionaryEnumerator = MsnSnapShotDataRequests.GetEnumerator()
             'returnDictionary Request
-            While MnsShapShotDataListEnumerator.MoveNext()
-                Dim Request As Object = MnsShapShotDataListEnumerator.Current
+            While MsnSnapShotDataListEnumerator.MoveNext()
+                Dim Request As Object = MsnSnapShotDataListEnumerator.Current
                 If CType(Request.Value, Api.Requests.IxdeliaRequest).Request Is Nothing Then
                     StartWebRequestAsync(CType(Request.Value, Api.Requests.IxdeliaRequest))
                 End If
@@ -573,9 +573,9 @@ Public Class Manager
         End SyncLock
     End Sub
 
-    Friend Sub AbortMnsRequests()
-        SyncLock MnsShapShotDataRequests.SyncRoot
-            Dim YahooSnapShotDataComponentsEnumerator As System.Collections.IDictionaryEnumerator = MnsShapShotDataRequests.GetEnumerator()
+    Friend Sub AbortMsnRequests()
+        SyncLock MsnSnapShotDataRequests.SyncRoot
+            Dim YahooSnapShotDataComponentsEnumerator As System.Collections.IDictionaryEnumerator = MsnSnapShotDataRequests.GetEnumerator()
             'returnDictionary Request
             While YahooSnapShotDataComponentsEnumerator.MoveNext()
                 Dim Request As Object = YahooSnapShotDataComponentsEnumerator.Current
@@ -584,7 +584,7 @@ Public Class Manager
                     Log.AddRecord(Date.Now, Utils.GetDelayedDataFormattedSymbolsList(CType(Request.Value, Api.Requests.IxdeliaRequest).SymbolsList), Enums.LogEvent.RequestAborted)
                 End If
             End While
-            MnsShapShotDataRequests.Clear()
+            MsnSnapShotDataRequests.Clear()
             RaiseEvent OnRealTimeDataRequestsAbortEvent()
         End SyncLock
     End Sub
@@ -634,10 +634,10 @@ Public Class Manager
         Log.AddRecord(Date.Now, String.Empty, Enums.LogEvent.RequestAborted)
     End Sub
 
-    Friend Sub AbortMnsSnapShotRequest()
-        If Not _MnsShapShotDataRequest Is Nothing Then
-            Log.AddRecord(Date.Now, Utils.GetDelayedDataFormattedSymbolsList(_MnsShapShotDataRequest.SymbolsList), Enums.LogEvent.RequestAborted)
-            _MnsShapShotDataRequest.AbortWebRequest()
+    Friend Sub AbortMsnSnapShotRequest()
+        If Not _MsnSnapShotDataRequest Is Nothing Then
+            Log.AddRecord(Date.Now, Utils.GetDelayedDataFormattedSymbolsList(_MsnSnapShotDataRequest.SymbolsList), Enums.LogEvent.RequestAborted)
+            _MsnSnapShotDataRequest.AbortWebRequest()
         End If
     End Sub
 
