@@ -415,10 +415,10 @@ Public Class Manager
 
     Private Sub DoLoadYahooRealTimeDataList()
         SyncLock YahooRealTimeDataRequests.SyncRoot
-            Dim YahooSnapShotDataComponentsEnumerator As System.Collections.IDictionaryEnumerator = YahooRealTimeDataRequests.GetEnumerator()
+            Dim YahooRealTimeDataRequestsEnumerator As System.Collections.IDictionaryEnumerator = YahooRealTimeDataRequests.GetEnumerator()
             'returnDictionary Request
-            While YahooSnapShotDataComponentsEnumerator.MoveNext()
-                Dim Request As Object = YahooSnapShotDataComponentsEnumerator.Current
+            While YahooRealTimeDataRequestsEnumerator.MoveNext()
+                Dim Request As Object = YahooRealTimeDataRequestsEnumerator.Current
                 If CType(Request.Value, Api.Requests.IxdeliaRequest).Request Is Nothing Then
                     StartWebRequestAsync(CType(Request.Value, Api.Requests.IxdeliaRequest))
                 End If
@@ -558,10 +558,10 @@ Public Class Manager
 
     Friend Sub AbortYahooRealTimeRequests()
         SyncLock YahooRealTimeDataRequests.SyncRoot
-            Dim YahooSnapShotDataComponentsEnumerator As System.Collections.IDictionaryEnumerator = YahooRealTimeDataRequests.GetEnumerator()
+            Dim YahooRealTimeDataRequestsEnumerator As System.Collections.IDictionaryEnumerator = YahooRealTimeDataRequests.GetEnumerator()
             'returnDictionary Request
-            While YahooSnapShotDataComponentsEnumerator.MoveNext()
-                Dim Request As Object = YahooSnapShotDataComponentsEnumerator.Current
+            While YahooRealTimeDataRequestsEnumerator.MoveNext()
+                Dim Request As Object = YahooRealTimeDataRequestsEnumerator.Current
                 If Not CType(Request.Value, Api.Requests.IxdeliaRequest).AlreadyComplete Then
                     Request.Value.AbortWebRequest()
                     Log.AddRecord(Date.Now, Utils.GetDelayedDataFormattedSymbolsList(CType(Request.Value, Api.Requests.IxdeliaRequest).SymbolsList), Enums.LogEvent.RequestAborted)
@@ -575,10 +575,10 @@ Public Class Manager
 
     Friend Sub AbortMsnRequests()
         SyncLock MsnSnapShotDataRequests.SyncRoot
-            Dim YahooSnapShotDataComponentsEnumerator As System.Collections.IDictionaryEnumerator = MsnSnapShotDataRequests.GetEnumerator()
+            Dim MsnSnapShotDataListEnumerator As System.Collections.IDictionaryEnumerator = MsnSnapShotDataRequests.GetEnumerator()
             'returnDictionary Request
-            While YahooSnapShotDataComponentsEnumerator.MoveNext()
-                Dim Request As Object = YahooSnapShotDataComponentsEnumerator.Current
+            While MsnSnapShotDataListEnumerator.MoveNext()
+                Dim Request As Object = MsnSnapShotDataListEnumerator.Current
                 If Not CType(Request.Value, Api.Requests.IxdeliaRequest).AlreadyComplete Then
                     Request.Value.AbortWebRequest()
                     Log.AddRecord(Date.Now, Utils.GetDelayedDataFormattedSymbolsList(CType(Request.Value, Api.Requests.IxdeliaRequest).SymbolsList), Enums.LogEvent.RequestAborted)
