@@ -166,8 +166,7 @@ Public Class MainLoader
     Public Function GetYahooRealTimeList() As ArrayList
         ' Clone makes a shallow copy. The caller may change the returned list freely, but its
         ' items are the same objects as in the collected list.
-        Dim data As ArrayList = DirectCast(_rtDataList.Clone, ArrayList)
-        Return data
+        Return DirectCast(_rtDataList.Clone, ArrayList)
     End Function
 
     ''' <summary>
@@ -216,12 +215,12 @@ Public Class MainLoader
     ''' <remarks></remarks>
     Private Sub OnYahooECNDataLoadTimerTick(ByVal sender As Object, ByVal e As EventArgs)
         ' Each ECN round raises OnYahooRealTimeDataLoaded at most once. It comes either from
-        ' OnRequestFinnished when every symbol answered, or from here with the partial data when
+        ' OnManagerRequestFinished when every symbol answered, or from here with the partial data when
         ' the tick comes first. _ecnRoundFinished guards against a second raise.
         If Not _ecnRoundFinished Then
             _manager.AbortEcnRealTimeRequests()
-            Dim enclist As ArrayList = GetECNDataList()
-            RaiseEvent OnYahooRealTimeDataLoaded(enclist, Enums.RealTimeRequestType.ECN)
+            Dim ecnList As ArrayList = GetECNDataList()
+            RaiseEvent OnYahooRealTimeDataLoaded(ecnList, Enums.RealTimeRequestType.ECN)
             _ecnRoundFinished = True
             _ecnRequestsFinished = 0
             Console.WriteLine("Start new ECN Request Circle")
@@ -281,8 +280,7 @@ Public Class MainLoader
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function GetECNDataList() As ArrayList
-        Dim data As ArrayList = CType(_ecnDataList.Clone, ArrayList)
-        Return data
+        Return CType(_ecnDataList.Clone, ArrayList)
     End Function
 
 #End Region
@@ -354,8 +352,7 @@ Public Class MainLoader
     End Sub
 
     Public Function GetSnapShotDataList() As ArrayList
-        Dim datalist As ArrayList = CType(_snapShotDataList.Clone, ArrayList)
-        Return datalist
+        Return CType(_snapShotDataList.Clone, ArrayList)
     End Function
 
 #End Region
@@ -463,8 +460,7 @@ Public Class MainLoader
     ''' <returns>Msn SnapShot data list</returns>
     ''' <remarks></remarks>
     Public Function GetMsnSnapShotDataList() As ArrayList
-        Dim datalist As ArrayList = CType(_msnDataList.Clone, ArrayList)
-        Return datalist
+        Return CType(_msnDataList.Clone, ArrayList)
     End Function
 
     ''' <summary>
@@ -505,7 +501,7 @@ Public Class MainLoader
     ''' Adds event handlers
     ''' </summary>
     Private Sub AddEventHandlers()
-        AddHandler _manager.OnRequestFinnishedEvent, AddressOf OnRequestFinnished
+        AddHandler _manager.OnRequestFinnishedEvent, AddressOf OnManagerRequestFinished
         AddHandler _manager.OnRequestStartEvent, AddressOf OnManagerRequestStart
         AddHandler _manager.OnTimedOutEvent, AddressOf OnTimedOut
         AddHandler _manager.OnWebExceptionEvent, AddressOf OnWebException
@@ -552,7 +548,7 @@ Public Class MainLoader
 
 #End Region
 
-#Region "OnWeException"
+#Region "OnWebException"
 
     Private Sub OnWebException(ByVal exception As WebException, ByVal request As IxdeliaRequest)
         Try
@@ -610,9 +606,9 @@ Public Class MainLoader
 
 #End Region
 
-#Region "OnRequestFinnished"
+#Region "OnManagerRequestFinished"
 
-    Private Sub OnRequestFinnished(ByVal request As IxdeliaRequest)
+    Private Sub OnManagerRequestFinished(ByVal request As IxdeliaRequest)
         ' Exceptions thrown here, including those from subscribers of the raised events, are
         ' caught and dropped, so they do not reach the manager.
         Try
@@ -657,8 +653,8 @@ Public Class MainLoader
                     ' Same rule as for snapshots: only ECN responses are counted, and
                     ' _ecnRoundFinished stops a second report of the round.
                     If _ecnRequestCount = _ecnRequestsFinished And Not _ecnRoundFinished Then
-                        Dim encList As ArrayList = GetECNDataList()
-                        RaiseEvent OnYahooRealTimeDataLoaded(encList, Enums.RealTimeRequestType.ECN)
+                        Dim ecnList As ArrayList = GetECNDataList()
+                        RaiseEvent OnYahooRealTimeDataLoaded(ecnList, Enums.RealTimeRequestType.ECN)
                         _ecnRoundFinished = True
                         _ecnRequestsFinished = 0
                         Console.WriteLine("All Requests for ENCData finnished.")
@@ -735,7 +731,7 @@ Public Class MainLoader
     ''' Removes Event handlers.
     ''' </summary>
     Private Sub RemoveEventHandlers()
-        RemoveHandler _manager.OnRequestFinnishedEvent, AddressOf OnRequestFinnished
+        RemoveHandler _manager.OnRequestFinnishedEvent, AddressOf OnManagerRequestFinished
         RemoveHandler _manager.OnRequestStartEvent, AddressOf OnManagerRequestStart
         RemoveHandler _manager.OnTimedOutEvent, AddressOf OnTimedOut
         RemoveHandler _manager.OnWebExceptionEvent, AddressOf OnWebException
