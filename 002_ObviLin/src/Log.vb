@@ -41,11 +41,8 @@ Public Class Log
     ''' </summary>
     Public Function GetLogQueue() As ArrayList
 
-        Dim queueCopy As ArrayList
-
         SyncLock _logQueue.SyncRoot
-            queueCopy = _logQueue.Clone()
-            Return queueCopy
+            Return _logQueue.Clone()
         End SyncLock
 
     End Function

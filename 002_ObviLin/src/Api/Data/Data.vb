@@ -200,8 +200,7 @@ Namespace Api.Data
             ' Row layout: the option name is field 7 and the quote values are fields 8 to 13. A
             ' row needs at least 14 comma-separated fields, or indexing throws
             ' IndexOutOfRangeException.
-            Dim currentValue As String = s
-            Dim values As String() = currentValue.Split(New Char() {","c})
+            Dim values As String() = s.Split(New Char() {","c})
             If values.Length <= 0 Then
                 Return
             End If
@@ -271,8 +270,7 @@ Namespace Api.Data
         Friend Sub ParseSecondFormat(ByRef s As String)
             ' Same steps as ParseFirstFormat, but the name is field 0 and the quote values are
             ' fields 1 to 6. A row needs at least 7 fields.
-            Dim currentValue As String = s
-            Dim values As String() = currentValue.Split(New Char() {","c})
+            Dim values As String() = s.Split(New Char() {","c})
             If values.Length <= 0 Then
                 Return
             End If
@@ -508,8 +506,7 @@ Namespace Api.Data
         ''' IndexOutOfRangeException. Later fields are ignored.
         ''' </summary>
         Friend Sub ParseBasicQuote(ByRef s As String)
-            Dim currentValue As String = s
-            Dim values As String() = currentValue.Split(New Char() {","c})
+            Dim values As String() = s.Split(New Char() {","c})
             If values.Length <= 0 Then
                 Return
             End If
@@ -524,8 +521,7 @@ Namespace Api.Data
         ''' between them are never used.
         ''' </summary>
         Friend Sub ParseDetailQuote(ByRef s As String)
-            Dim currentValue As String = s
-            Dim values As String() = currentValue.Split(New Char() {","c})
+            Dim values As String() = s.Split(New Char() {","c})
             If values.Length <= 0 Then
                 Return
             End If
@@ -799,8 +795,7 @@ Namespace Api.Data
             If String.IsNullOrEmpty(s) Then
                 Return
             End If
-            Dim currentValue As String = s
-            Dim values As String() = currentValue.Split(New Char() {","c})
+            Dim values As String() = s.Split(New Char() {","c})
             If values.Length <= 0 Then
                 Return
             End If

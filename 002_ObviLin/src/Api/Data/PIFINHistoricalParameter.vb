@@ -8,8 +8,7 @@ Namespace Api.Data
         Private ReadOnly openInterestValue As Decimal
 
         Public Sub New(ByRef str As String)
-            Dim s = str
-            Dim strList = s.Split(Chr(9))
+            Dim strList = str.Split(ControlChars.Tab)
             If strList.Length = 0 Then
                 Exit Sub
             End If

@@ -58,8 +58,7 @@ Namespace Api.Data
         Protected Function GetNumberValue(ByRef element As HtmlElement) As Decimal
             Dim value As Decimal = 0.0
             If element IsNot Nothing Then
-                Dim text As String = element.Text
-                value = Utils.ToNumber(text)
+                value = Utils.ToNumber(element.Text)
             End If
             Return value
         End Function
@@ -100,11 +99,7 @@ Namespace Api.Data
 
         Protected Function GetDateTimeValue(ByRef element As HtmlElement) As Date
             If element IsNot Nothing Then
-                Dim value As Date
-                Dim s As String = element.Text
-
-                value = Utils.ToSummaryTime(s)
-                Return value
+                Return Utils.ToSummaryTime(element.Text)
             End If
             ' A missing element yields the current local time, not Date.MinValue.
             Return Date.Now
@@ -130,8 +125,7 @@ Namespace Api.Data
 
         Protected Function GetQuoteExpDateValue(ByRef element As HtmlElement) As Date
             If element IsNot Nothing Then
-                Dim s As String = element.Text
-                Return Utils.FormatYahooDate(s)
+                Return Utils.FormatYahooDate(element.Text)
             End If
             ' A missing element yields the current local time, not Date.MinValue.
             Return Date.Now

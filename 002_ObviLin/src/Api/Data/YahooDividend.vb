@@ -23,9 +23,8 @@ Namespace Api.Data
         ''' blank one) leaves both defaults.
         ''' </summary>
         Public Sub New(ByRef str As String)
-            Dim dataString As String = str
             Dim dividendDate As Date
-            Dim array As String() = dataString.Split(","c)
+            Dim array As String() = str.Split(","c)
             If array.Length <= 1 Then
                 Return
             End If

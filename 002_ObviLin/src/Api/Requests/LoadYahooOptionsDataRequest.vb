@@ -32,9 +32,7 @@ Public Class LoadYahooOptionsDataRequest
 
         ' EscapeUriString percent-encodes characters such as spaces but leaves &, = and / alone,
         ' so the query structure stays intact.
-        Dim s As String = Uri.EscapeUriString(stringBuilder.ToString())
-
-        Return s
+        Return Uri.EscapeUriString(stringBuilder.ToString())
     End Function
 
 #End Region

@@ -33,8 +33,8 @@ Namespace Api.Responses
                     Dim line = dataStream.ReadLine
                     ' Strips carriage returns and every double quote, e.g. "AAPL",1.5 becomes
                     ' AAPL,1.5.
-                    line = Replace(line, Chr(13), String.Empty)
-                    line = Replace(line, Chr(34), String.Empty)
+                    line = Replace(line, ControlChars.Cr, String.Empty)
+                    line = Replace(line, ControlChars.Quote, String.Empty)
                     Dim quote As RealTimeQuote = New RealTimeQuote
                     quote.Parse(line)
                     _realTimeData.Stocks.Add(quote)
