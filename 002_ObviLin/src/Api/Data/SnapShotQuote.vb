@@ -181,14 +181,14 @@ Namespace Api.Data
         ''' String.Empty, and TradeTime keeps the Date default (1/1/0001). The tables never set
         ''' IndexValue.
         ''' </summary>
-        Public Sub New(ByRef cfullName As String, ByRef firtTable As HtmlElement, ByRef secondTable As HtmlElement)
+        Public Sub New(ByRef cfullName As String, ByRef firstTable As HtmlElement, ByRef secondTable As HtmlElement)
             FullName = cfullName
 
-            CreateFirstTable(firtTable)
+            CreateFirstTable(firstTable)
             CreateSecondTable(secondTable)
         End Sub
 
-        Public Sub New(ByRef cfullName As String, ByRef cIndexValue As Decimal, ByRef cChange As Decimal, ByRef cPercentChange As String, ByRef cTradeTime As Date, ByRef firtTable As HtmlElement, ByRef secondTable As HtmlElement)
+        Public Sub New(ByRef cfullName As String, ByRef cIndexValue As Decimal, ByRef cChange As Decimal, ByRef cPercentChange As String, ByRef cTradeTime As Date, ByRef firstTable As HtmlElement, ByRef secondTable As HtmlElement)
             FullName = cfullName
             _indexValue = cIndexValue
             Change = cChange
@@ -197,7 +197,7 @@ Namespace Api.Data
             PercentChange = GetValue(cPercentChange)
             TradeTime = cTradeTime
 
-            CreateFirstTable(firtTable)
+            CreateFirstTable(firstTable)
             CreateSecondTable(secondTable)
         End Sub
 
@@ -207,16 +207,16 @@ Namespace Api.Data
                     ' Each child of s is cast with CType, so a child that is not an HtmlElement
                     ' makes the cast throw. Labels are matched by substring, and the first branch
                     ' whose label the th text contains wins.
-                    Dim diferentName As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
-                    If diferentName IsNot Nothing Then
+                    Dim columnLabel As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
+                    If columnLabel IsNot Nothing Then
                         ' And does not short-circuit, so the td lookup runs on every row, matched
                         ' or not. The Count check only keeps (0) from being read on a row with no
                         ' cells. A label found in a later row overwrites the value from an earlier
                         ' one.
-                        If diferentName.Text.Contains("Prev Close:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
+                        If columnLabel.Text.Contains("Prev Close:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td")(0)
                             _prevClose = GetNumberValue(element)
-                        ElseIf diferentName.Text.Contains("Open:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
+                        ElseIf columnLabel.Text.Contains("Open:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td")(0)
                             _open = GetNumberValue(element)
                         End If
@@ -228,16 +228,16 @@ Namespace Api.Data
         Private Sub CreateSecondTable(ByRef s As HtmlElement)
             If s IsNot Nothing Then
                 For Each node As HtmlNode In s.Nodes
-                    Dim diferentName As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
-                    If diferentName IsNot Nothing Then
+                    Dim columnLabel As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
+                    If columnLabel IsNot Nothing Then
                         ' The first two class-bearing elements in the row, in document order,
                         ' become the low and high ends. With fewer than two, DaysRange stays
                         ' String.Empty.
-                        If diferentName.Text.Contains("Day's Range:") And CType(node, HtmlElement).Nodes.FindByAttributeName("class").Count > 1 Then
+                        If columnLabel.Text.Contains("Day's Range:") And CType(node, HtmlElement).Nodes.FindByAttributeName("class").Count > 1 Then
                             Dim element1 As HtmlElement = CType(node, HtmlElement).Nodes.FindByAttributeName("class")(0)
                             Dim element2 As HtmlElement = CType(node, HtmlElement).Nodes.FindByAttributeName("class")(1)
                             _daysRange = GetQuoteRangeValue(element1, element2)
-                        ElseIf diferentName.Text.Contains("52wk Range:") And CType(node, HtmlElement).Nodes.FindByName("td", True).Count > 1 Then
+                        ElseIf columnLabel.Text.Contains("52wk Range:") And CType(node, HtmlElement).Nodes.FindByName("td", True).Count > 1 Then
                             Dim element1 As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td", True)(0)
                             Dim element2 As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td", True)(1)
                             _fivtyTwoWeekRange = GetQuoteRangeValue(element1, element2)
@@ -312,12 +312,12 @@ Namespace Api.Data
         Private Sub CreateFirstTable(ByRef s As HtmlElement)
             If s IsNot Nothing Then
                 For Each node As HtmlNode In s.Nodes
-                    Dim diferentName As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
-                    If diferentName IsNot Nothing Then
-                        If diferentName.Text.Contains("Prev Close:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
+                    Dim columnLabel As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
+                    If columnLabel IsNot Nothing Then
+                        If columnLabel.Text.Contains("Prev Close:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td")(0)
                             _prevClose = GetNumberValue(element)
-                        ElseIf diferentName.Text.Contains("YTD Return:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
+                        ElseIf columnLabel.Text.Contains("YTD Return:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td")(0)
                             _ytdReturn = GetValue(element)
                         End If
@@ -330,12 +330,12 @@ Namespace Api.Data
             If s IsNot Nothing Then
                 For Each node As HtmlNode In s.Nodes
                     ' A row without a th header is skipped whatever its cells hold.
-                    Dim Name As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
-                    If Name IsNot Nothing Then
-                        If Name.Text.Contains("Net Assets:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
+                    Dim columnLabel As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
+                    If columnLabel IsNot Nothing Then
+                        If columnLabel.Text.Contains("Net Assets:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td")(0)
                             _netAssets = GetValue(element)
-                        ElseIf Name.Text.Contains("Yield:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
+                        ElseIf columnLabel.Text.Contains("Yield:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td")(0)
                             _yield = GetValue(element)
                         End If
@@ -446,26 +446,26 @@ Namespace Api.Data
         Private Sub CreateFirstTable(ByRef s As HtmlElement)
             If s IsNot Nothing Then
                 For Each node As HtmlNode In s.Nodes
-                    Dim diferentName As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
-                    If diferentName IsNot Nothing Then
-                        If diferentName.Text.Contains("Prev Close:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
+                    Dim columnLabel As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
+                    If columnLabel IsNot Nothing Then
+                        If columnLabel.Text.Contains("Prev Close:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td")(0)
                             _previousClose = GetNumberValue(element)
-                        ElseIf diferentName.Text.Contains("Open:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
+                        ElseIf columnLabel.Text.Contains("Open:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td")(0)
                             _open = GetNumberValue(element)
-                        ElseIf diferentName.Text.Contains("Bid:") And CType(node, HtmlElement).Nodes.FindByName("td", True).Count > 0 Then
+                        ElseIf columnLabel.Text.Contains("Bid:") And CType(node, HtmlElement).Nodes.FindByName("td", True).Count > 0 Then
                             ' Bid, Ask and Volume read their cell with FindByName("td", True),
                             ' unlike the single-argument lookups in the other rows.
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td", True)(0)
                             _bid = GetNumberValue(element)
-                        ElseIf diferentName.Text.Contains("Ask:") And CType(node, HtmlElement).Nodes.FindByName("td", True).Count > 0 Then
+                        ElseIf columnLabel.Text.Contains("Ask:") And CType(node, HtmlElement).Nodes.FindByName("td", True).Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td", True)(0)
                             _ask = GetNumberValue(element)
-                        ElseIf diferentName.Text.Contains("Strike:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
+                        ElseIf columnLabel.Text.Contains("Strike:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td")(0)
                             _strike = GetNumberValue(element)
-                        ElseIf diferentName.Text.Contains("Expire Date:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
+                        ElseIf columnLabel.Text.Contains("Expire Date:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td")(0)
                             ' With no Expire Date row, ExpireDate keeps the Date default
                             ' (1/1/0001). Date.Now appears only when the looked-up cell itself is
@@ -480,22 +480,22 @@ Namespace Api.Data
         Private Sub CreateSecondTable(ByRef s As HtmlElement)
             If s IsNot Nothing Then
                 For Each node As HtmlNode In s.Nodes
-                    Dim diferentName As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
-                    If diferentName IsNot Nothing Then
-                        If diferentName.Text.Contains("Day's Range:") And CType(node, HtmlElement).Nodes.FindByAttributeName("class").Count > 1 Then
+                    Dim columnLabel As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("th")(0)
+                    If columnLabel IsNot Nothing Then
+                        If columnLabel.Text.Contains("Day's Range:") And CType(node, HtmlElement).Nodes.FindByAttributeName("class").Count > 1 Then
                             Dim element1 As HtmlElement = CType(node, HtmlElement).Nodes.FindByAttributeName("class")(0)
                             Dim element2 As HtmlElement = CType(node, HtmlElement).Nodes.FindByAttributeName("class")(1)
 
                             _daysRange = GetQuoteRangeValue(element1, element2)
-                        ElseIf diferentName.Text.Contains("Contract Range:") And CType(node, HtmlElement).Nodes.FindByAttributeName("class").Count > 1 Then
+                        ElseIf columnLabel.Text.Contains("Contract Range:") And CType(node, HtmlElement).Nodes.FindByAttributeName("class").Count > 1 Then
                             Dim element1 As HtmlElement = CType(node, HtmlElement).Nodes.FindByAttributeName("class")(0)
                             Dim element2 As HtmlElement = CType(node, HtmlElement).Nodes.FindByAttributeName("class")(1)
 
                             _contractRange = GetQuoteRangeValue(element1, element2)
-                        ElseIf diferentName.Text.Contains("Volume:") And CType(node, HtmlElement).Nodes.FindByName("td", True).Count > 0 Then
+                        ElseIf columnLabel.Text.Contains("Volume:") And CType(node, HtmlElement).Nodes.FindByName("td", True).Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td", True)(0)
                             _volume = GetNumberValue(element)
-                        ElseIf diferentName.Text.Contains("Open Interest:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
+                        ElseIf columnLabel.Text.Contains("Open Interest:") And CType(node, HtmlElement).Nodes.FindByName("td").Count > 0 Then
                             Dim element As HtmlElement = CType(node, HtmlElement).Nodes.FindByName("td")(0)
                             _openInterest = GetNumberValue(element)
                         End If
