@@ -42,8 +42,8 @@ Namespace Api.Data
                 Dim previousCloseItem = DirectCast(r(4), HtmlElement)
                 PreviousClose = GetNumberFromItem(previousCloseItem)
 
-                Dim higItem = DirectCast(r(5), HtmlElement)
-                High = GetNumberFromItem(higItem)
+                Dim highItem = DirectCast(r(5), HtmlElement)
+                High = GetNumberFromItem(highItem)
 
                 Dim lowItem = DirectCast(r(6), HtmlElement)
                 Low = GetNumberFromItem(lowItem)
@@ -61,9 +61,9 @@ Namespace Api.Data
                 PercentChange = GetChangeFromItem(percentChangeItem)
 
                 ' Cell 11 comes before cell 10 in the result, so cells "20" and "10" give "10-20".
-                Dim fiftyTowWeekRangeItem = DirectCast(r(10), HtmlElement)
-                Dim fiftyTowWeekItem = DirectCast(r(11), HtmlElement)
-                FivtyTwoWeekRange = GetRangeFromItem(fiftyTowWeekItem, fiftyTowWeekRangeItem)
+                Dim fiftyTwoWeekRangeItem = DirectCast(r(10), HtmlElement)
+                Dim fiftyTwoWeekItem = DirectCast(r(11), HtmlElement)
+                FivtyTwoWeekRange = GetRangeFromItem(fiftyTwoWeekItem, fiftyTwoWeekRangeItem)
 
                 Dim marketCapItem = DirectCast(r(12), HtmlElement)
                 MarketCap = GetMarketCapFromItem(marketCapItem)
@@ -111,11 +111,11 @@ Namespace Api.Data
             End If
             Return re
         End Function
-        Private Function GetRangeFromItem(ByRef fistItem As HtmlElement, ByRef secondItem As HtmlElement) As String
+        Private Function GetRangeFromItem(ByRef firstItem As HtmlElement, ByRef secondItem As HtmlElement) As String
             Dim re As String = String.Empty
             ' The range stays empty if either cell is missing. And evaluates both tests.
-            If fistItem IsNot Nothing And secondItem IsNot Nothing Then
-                re = fistItem.Text & "-" & secondItem.Text
+            If firstItem IsNot Nothing And secondItem IsNot Nothing Then
+                re = firstItem.Text & "-" & secondItem.Text
             End If
 
             Return re

@@ -14,10 +14,10 @@ Namespace Api.Data
         Private previousCloseValue As Decimal
         Private bidSizeValue As Decimal
         Private askSizeValue As Decimal
-        Private vgValumeValue As Decimal
+        Private avgVolumeValue As Decimal
         Private lastValue As Decimal
-        Private NaNValue As Decimal
-        Private yTdreturnValue As String = String.Empty
+        Private navValue As Decimal
+        Private ytdReturnValue As String = String.Empty
         Private netAssetValue As String = String.Empty
         Private peValue As Decimal
         Private yieldValue As String = String.Empty
@@ -91,7 +91,7 @@ Namespace Api.Data
         End Property
         Public ReadOnly Property AvgVolume() As Decimal
             Get
-                Return vgValumeValue
+                Return avgVolumeValue
             End Get
         End Property
         Public ReadOnly Property Last() As Decimal
@@ -102,13 +102,13 @@ Namespace Api.Data
 
         Public ReadOnly Property Nav() As Decimal
             Get
-                Return NaNValue
+                Return navValue
             End Get
         End Property
 
         Public ReadOnly Property YTDReturn() As String
             Get
-                Return yTdreturnValue
+                Return ytdReturnValue
             End Get
         End Property
         Public ReadOnly Property NetAssets() As String
@@ -166,14 +166,14 @@ Namespace Api.Data
                         ElseIf a.Text.Contains("NAV") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
 
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD)(0), HtmlElement)
-                            NaNValue = MyBase.GetNumberValue(td)
+                            navValue = MyBase.GetNumberValue(td)
                         ElseIf a.Text.Contains("Assets") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD)(0), HtmlElement)
                             netAssetValue = MyBase.GetValue(td)
                         ElseIf a.Text.Contains("YTD") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
 
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD)(0), HtmlElement)
-                            yTdreturnValue = MyBase.GetValue(td)
+                            ytdReturnValue = MyBase.GetValue(td)
                         End If
                     End If
                 Next
@@ -206,7 +206,7 @@ Namespace Api.Data
                         ElseIf a.Text.Contains("A/D Vol") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
 
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD)(0), HtmlElement)
-                            vgValumeValue = MyBase.GetNumberValue(td)
+                            avgVolumeValue = MyBase.GetNumberValue(td)
                         ElseIf a.Text.Contains("P/E") And DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD).Count > 0 Then
 
                             Dim td = DirectCast(DirectCast(child, HtmlElement).Nodes.FindByName(IxdeliaConstant.TAG_TD)(0), HtmlElement)
