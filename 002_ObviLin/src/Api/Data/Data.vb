@@ -639,10 +639,10 @@ Namespace Api.Data
 
             'view-index
             'ice-row
-            Dim liNoIconNodes As HtmlNodeCollection = viewIndexNode.Nodes.FindByName("div").FindByAttributeNameValue("class", "ice-row")
+            Dim iceRowNodes As HtmlNodeCollection = viewIndexNode.Nodes.FindByName("div").FindByAttributeNameValue("class", "ice-row")
             ' Each "ice-row" div is a row header. Its value is read from the header's parent, not
             ' from the header itself.
-            For Each node As HtmlNode In liNoIconNodes
+            For Each node As HtmlNode In iceRowNodes
 
                 Dim headerText As String = CType(node, HtmlElement).Text
 

@@ -54,10 +54,10 @@ Namespace Api.Responses
                                     ' "put", are dropped.
                                     If el.Attribute("type") IsNot Nothing Then
                                         If el.Attribute("type").Value = "call" Then
-                                            Dim call1 As New YahooOption
-                                            call1.LoadOptionElement(el)
-                                            call1.SetExpirationDate(expirationDateStr)
-                                            allCalls.Add(call1)
+                                            Dim callOption As New YahooOption
+                                            callOption.LoadOptionElement(el)
+                                            callOption.SetExpirationDate(expirationDateStr)
+                                            allCalls.Add(callOption)
                                         ElseIf el.Attribute("type").Value = "put" Then
                                             Dim put As New YahooOption
                                             put.LoadFromElement(el)

@@ -31,25 +31,25 @@ Namespace Api.Responses
             Try
                 ' Parse each parts of the datamodel
                 Using sr = New StreamReader(dataStream.BaseStream)
-                    Dim datas As String = sr.ReadToEnd
+                    Dim html As String = sr.ReadToEnd
 
-                    Dim doc2 = HtmlDocument.Create(datas)
-                    If doc2 IsNot Nothing Then
+                    Dim document = HtmlDocument.Create(html)
+                    If document IsNot Nothing Then
 
                         ' Created before the tables are checked, so a page without them still
                         ' yields data that carries only the symbol.
                         _snapShotData = New YahooSnapShotData(_symbol)
 
-                        Dim resHeader = ParseHeader(doc2)
-                        Dim resLastPrice = ParseLastPrice(doc2)
-                        Dim resChange = ParseChange(doc2)
-                        Dim resPercentChange = ParsePercentChange(doc2)
-                        Dim resTradeTime = ParseTradeTime(doc2)
+                        Dim resHeader = ParseHeader(document)
+                        Dim resLastPrice = ParseLastPrice(document)
+                        Dim resChange = ParseChange(document)
+                        Dim resPercentChange = ParsePercentChange(document)
+                        Dim resTradeTime = ParseTradeTime(document)
 
                         ' The first table of each class is passed whole to whichever snapshot
                         ' constructor is chosen.
-                        Dim tdLeftList As HtmlElement = doc2.Nodes.FindByName("table").FindByAttributeNameValue("class", "yfnc_datamodoutline1")(0)
-                        Dim tdRightList As HtmlElement = doc2.Nodes.FindByName("table").FindByAttributeNameValue("class", "yfnc_datamodoutline2")(0)
+                        Dim tdLeftList As HtmlElement = document.Nodes.FindByName("table").FindByAttributeNameValue("class", "yfnc_datamodoutline1")(0)
+                        Dim tdRightList As HtmlElement = document.Nodes.FindByName("table").FindByAttributeNameValue("class", "yfnc_datamodoutline2")(0)
 
                         ' And evaluates both sides. That has no effect here because both operands
                         ' are plain locals.
