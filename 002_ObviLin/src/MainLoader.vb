@@ -847,19 +847,19 @@ Public Class MainLoader
         ' holding the rest. Example: 410 symbols with count 195 give groups of 195 (indices
         ' 0-194), 195 (195-389) and 20 (390-409). Empty input gives an empty list. count must be
         ' positive; the callers pass 195 and 20.
-        Dim dec As Decimal
+        Dim fullGroups As Decimal
         Dim groups As New List(Of List(Of String))
         Dim remainder As Decimal
-        Dim count2 As Int32
-        count2 = symbols.Count 'Only move to variable
+        Dim symbolCount As Int32
+        symbolCount = symbols.Count 'Only move to variable
         ' The division is floating point, so Truncate is needed to get the number of full groups:
         ' 410 / 195 = 2.10..., truncated to 2.
-        dec = CDec(Math.Truncate(count2 / count))
-        remainder = count2 Mod count
+        fullGroups = CDec(Math.Truncate(symbolCount / count))
+        remainder = symbolCount Mod count
         Dim i As Int32
-        ' With fewer symbols than count, dec is 0 and this loop runs from 0 to -1, that is not at
-        ' all; only the remainder group is built.
-        For i = 0 To CInt(dec - 1)
+        ' With fewer symbols than count, fullGroups is 0 and this loop runs from 0 to -1, that is
+        ' not at all; only the remainder group is built.
+        For i = 0 To CInt(fullGroups - 1)
             Dim symlist As New List(Of String)
             groups.Insert(i, symlist)
             Dim x As Int32
@@ -869,11 +869,11 @@ Public Class MainLoader
         Next
         If remainder > 0 Then
             Dim symlist As New List(Of String)
-            groups.Insert(CInt(dec), symlist)
+            groups.Insert(CInt(fullGroups), symlist)
             Dim x As Int32
             ' The remainder group starts right after the last full group: after 2 groups of 195 it
             ' starts at index 390.
-            For x = CInt(dec * count) To symbols.Count - 1
+            For x = CInt(fullGroups * count) To symbols.Count - 1
                 symlist.Add(symbols.ElementAtOrDefault(x))
             Next
         End If
