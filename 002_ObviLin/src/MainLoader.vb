@@ -166,8 +166,7 @@ Public Class MainLoader
     Public Function GetYahooRealTimeList() As ArrayList
         ' Clone makes a shallow copy. The caller may change the returned list freely, but its
         ' items are the same objects as in the collected list.
-        Dim data As ArrayList = DirectCast(_rtDataList.Clone, ArrayList)
-        Return data
+        Return DirectCast(_rtDataList.Clone, ArrayList)
     End Function
 
     ''' <summary>
@@ -216,12 +215,12 @@ Public Class MainLoader
     ''' <remarks></remarks>
     Private Sub OnYahooECNDataLoadTimerTick(ByVal sender As Object, ByVal e As EventArgs)
         ' Each ECN round raises OnYahooRealTimeDataLoaded at most once. It comes either from
-        ' OnRequestFinnished when every symbol answered, or from here with the partial data when
+        ' OnManagerRequestFinished when every symbol answered, or from here with the partial data when
         ' the tick comes first. _ecnRoundFinished guards against a second raise.
         If Not _ecnRoundFinished Then
             _manager.AbortEcnRealTimeRequests()
-            Dim enclist As ArrayList = GetECNDataList()
-            RaiseEvent OnYahooRealTimeDataLoaded(enclist, Enums.RealTimeRequestType.ECN)
+            Dim ecnList As ArrayList = GetECNDataList()
+            RaiseEvent OnYahooRealTimeDataLoaded(ecnList, Enums.RealTimeRequestType.ECN)
             _ecnRoundFinished = True
             _ecnRequestsFinished = 0
             Console.WriteLine("Start new ECN Request Circle")
@@ -281,8 +280,7 @@ Public Class MainLoader
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function GetECNDataList() As ArrayList
-        Dim data As ArrayList = CType(_ecnDataList.Clone, ArrayList)
-        Return data
+        Return CType(_ecnDataList.Clone, ArrayList)
     End Function
 
 #End Region
@@ -354,8 +352,7 @@ Public Class MainLoader
     End Sub
 
     Public Function GetSnapShotDataList() As ArrayList
-        Dim datalist As ArrayList = CType(_snapShotDataList.Clone, ArrayList)
-        Return datalist
+        Return CType(_snapShotDataList.Clone, ArrayList)
     End Function
 
 #End Region
@@ -410,7 +407,7 @@ Public Class MainLoader
     Private Sub OnMsnSnapShotLoadTimerTick(ByVal sender As Object, ByVal e As EventArgs)
         If _isComplexMsnSnapShotRequest Then
             If Not _isMsnRequestFinishedComplex Then
-                _manager.AbortMnsRequests()
+                _manager.AbortMsnRequests()
                 RaiseEvent OnRequestFinished(New LoadMnsShapShotDataRequest(_manager, New List(Of String)))
                 _isMsnRequestFinishedComplex = True
                 _msnRequestFinishCount = 0
@@ -421,7 +418,7 @@ Public Class MainLoader
             _isMsnRequestFinishedComplex = False
             _manager.Log.Clear()
             If _manager.IsInternetAvailable Then
-                _manager.QueueMnsRequests(_msnSymbolGroups)
+                _manager.QueueMsnRequests(_msnSymbolGroups)
             Else
                 _manager.Log.AddRecord(Now, String.Empty, Enums.LogEvent.NoConnection)
                 RaiseEvent OnComputerHasNoInternetConnection()
@@ -434,7 +431,7 @@ Public Class MainLoader
                 CreateMsnSnapShotDataLoadTimer()
             End If
             If _manager.IsInternetAvailable Then
-                _manager.RequestMnsSnapShotData(_msnSymbols)
+                _manager.RequestMsnSnapShotData(_msnSymbols)
             Else
                 _manager.Log.AddRecord(Now, String.Empty, Enums.LogEvent.NoConnection)
                 RaiseEvent OnComputerHasNoInternetConnection()
@@ -463,8 +460,7 @@ Public Class MainLoader
     ''' <returns>Msn SnapShot data list</returns>
     ''' <remarks></remarks>
     Public Function GetMsnSnapShotDataList() As ArrayList
-        Dim datalist As ArrayList = CType(_msnDataList.Clone, ArrayList)
-        Return datalist
+        Return CType(_msnDataList.Clone, ArrayList)
     End Function
 
     ''' <summary>
@@ -505,7 +501,7 @@ Public Class MainLoader
     ''' Adds event handlers
     ''' </summary>
     Private Sub AddEventHandlers()
-        AddHandler _manager.OnRequestFinnishedEvent, AddressOf OnRequestFinnished
+        AddHandler _manager.OnRequestFinnishedEvent, AddressOf OnManagerRequestFinished
         AddHandler _manager.OnRequestStartEvent, AddressOf OnManagerRequestStart
         AddHandler _manager.OnTimedOutEvent, AddressOf OnTimedOut
         AddHandler _manager.OnWebExceptionEvent, AddressOf OnWebException
@@ -552,7 +548,7 @@ Public Class MainLoader
 
 #End Region
 
-#Region "OnWeException"
+#Region "OnWebException"
 
     Private Sub OnWebException(ByVal exception As WebException, ByVal request As IxdeliaRequest)
         Try
@@ -610,9 +606,9 @@ Public Class MainLoader
 
 #End Region
 
-#Region "OnRequestFinnished"
+#Region "OnManagerRequestFinished"
 
-    Private Sub OnRequestFinnished(ByVal request As IxdeliaRequest)
+    Private Sub OnManagerRequestFinished(ByVal request As IxdeliaRequest)
         ' Exceptions thrown here, including those from subscribers of the raised events, are
         ' caught and dropped, so they do not reach the manager.
         Try
@@ -657,8 +653,8 @@ Public Class MainLoader
                     ' Same rule as for snapshots: only ECN responses are counted, and
                     ' _ecnRoundFinished stops a second report of the round.
                     If _ecnRequestCount = _ecnRequestsFinished And Not _ecnRoundFinished Then
-                        Dim encList As ArrayList = GetECNDataList()
-                        RaiseEvent OnYahooRealTimeDataLoaded(encList, Enums.RealTimeRequestType.ECN)
+                        Dim ecnList As ArrayList = GetECNDataList()
+                        RaiseEvent OnYahooRealTimeDataLoaded(ecnList, Enums.RealTimeRequestType.ECN)
                         _ecnRoundFinished = True
                         _ecnRequestsFinished = 0
                         Console.WriteLine("All Requests for ENCData finnished.")
@@ -735,7 +731,7 @@ Public Class MainLoader
     ''' Removes Event handlers.
     ''' </summary>
     Private Sub RemoveEventHandlers()
-        RemoveHandler _manager.OnRequestFinnishedEvent, AddressOf OnRequestFinnished
+        RemoveHandler _manager.OnRequestFinnishedEvent, AddressOf OnManagerRequestFinished
         RemoveHandler _manager.OnRequestStartEvent, AddressOf OnManagerRequestStart
         RemoveHandler _manager.OnTimedOutEvent, AddressOf OnTimedOut
         RemoveHandler _manager.OnWebExceptionEvent, AddressOf OnWebException
@@ -851,19 +847,19 @@ Public Class MainLoader
         ' holding the rest. Example: 410 symbols with count 195 give groups of 195 (indices
         ' 0-194), 195 (195-389) and 20 (390-409). Empty input gives an empty list. count must be
         ' positive; the callers pass 195 and 20.
-        Dim dec As Decimal
+        Dim fullGroups As Decimal
         Dim groups As New List(Of List(Of String))
         Dim remainder As Decimal
-        Dim count2 As Int32
-        count2 = symbols.Count 'Only move to variable
+        Dim symbolCount As Int32
+        symbolCount = symbols.Count 'Only move to variable
         ' The division is floating point, so Truncate is needed to get the number of full groups:
         ' 410 / 195 = 2.10..., truncated to 2.
-        dec = CDec(Math.Truncate(count2 / count))
-        remainder = count2 Mod count
+        fullGroups = CDec(Math.Truncate(symbolCount / count))
+        remainder = symbolCount Mod count
         Dim i As Int32
-        ' With fewer symbols than count, dec is 0 and this loop runs from 0 to -1, that is not at
-        ' all; only the remainder group is built.
-        For i = 0 To CInt(dec - 1)
+        ' With fewer symbols than count, fullGroups is 0 and this loop runs from 0 to -1, that is
+        ' not at all; only the remainder group is built.
+        For i = 0 To CInt(fullGroups - 1)
             Dim symlist As New List(Of String)
             groups.Insert(i, symlist)
             Dim x As Int32
@@ -873,11 +869,11 @@ Public Class MainLoader
         Next
         If remainder > 0 Then
             Dim symlist As New List(Of String)
-            groups.Insert(CInt(dec), symlist)
+            groups.Insert(CInt(fullGroups), symlist)
             Dim x As Int32
             ' The remainder group starts right after the last full group: after 2 groups of 195 it
             ' starts at index 390.
-            For x = CInt(dec * count) To symbols.Count - 1
+            For x = CInt(fullGroups * count) To symbols.Count - 1
                 symlist.Add(symbols.ElementAtOrDefault(x))
             Next
         End If
@@ -1024,10 +1020,10 @@ Public Class MainLoader
                 _isComplexMsnSnapShotRequest = True
                 _msnSymbolGroups = CreateRequestArrays(symbols, 20)
                 _msnRequestCountComplex = _msnSymbolGroups.Count
-                _manager.QueueMnsRequests(_msnSymbolGroups)
+                _manager.QueueMsnRequests(_msnSymbolGroups)
             Else
                 _isComplexMsnSnapShotRequest = False
-                _manager.RequestMnsSnapShotData(_msnSymbols)
+                _manager.RequestMsnSnapShotData(_msnSymbols)
             End If
             KillMsnSnapShotDataLoadTimer()
             If _rtRequestInterval <> 0 Then
@@ -1142,9 +1138,9 @@ Public Class MainLoader
         ' Batched and single Msn requests are likewise aborted through different manager calls,
         ' chosen by the mode of the last start.
         If _isComplexMsnSnapShotRequest Then
-            _manager.AbortMnsRequests()
+            _manager.AbortMsnRequests()
         Else
-            _manager.AbortMnsSnapShotRequest()
+            _manager.AbortMsnSnapShotRequest()
         End If
         KillMsnSnapShotDataLoadTimer()
     End Sub
