@@ -28,41 +28,41 @@ Namespace Api.Requests
         End Sub
 
         ''' <summary>
-        ''' Each ad(name, value) call adds one form field, in call order. Most fields go with empty
+        ''' Each Add(name, value) call adds one form field, in call order. Most fields go with empty
         ''' values, and the symbol is carried in one of them.
         ''' </summary>
         Protected Overrides Function CreatePostParameters() As Byte()
             Dim parameters As New TextAccumulator
-            parameters.ad(StringTable.an(-197171710), String.Empty)
-            parameters.ad(StringTable.an(-197171682), String.Empty)
-            parameters.ad(StringTable.an(-197171672), StringTable.an(-197170746))
+            parameters.Add(StringTable.an(-197171710), String.Empty)
+            parameters.Add(StringTable.an(-197171682), String.Empty)
+            parameters.Add(StringTable.an(-197171672), StringTable.an(-197170746))
             With parameters
-                .ad(StringTable.an(-197165418), String.Empty)
-                .ad(StringTable.an(-197165402), StringTable.an(-197165400))
-                .ad(StringTable.an(-197165380), String.Empty)
-                .ad(StringTable.an(-197165492), String.Empty)
-                .ad(StringTable.an(-197165478), StringTable.an(-197165462))
-                .ad(StringTable.an(-197165455), String.Empty)
-                .ad(StringTable.an(-197165553), String.Empty)
-                .ad(StringTable.an(-197165538), String.Empty)
-                .ad(StringTable.an(-197165528), String.Empty)
-                .ad(StringTable.an(-197180977), String.Empty)
-                .ad(StringTable.an(-197180964), String.Empty)
-                .ad(StringTable.an(-197180938), String.Empty)
-                .ad(StringTable.an(-197181055), String.Empty)
-                .ad(StringTable.an(-197181019), StringTable.an(-197165462))
-                .ad(StringTable.an(-197181002), StringTable.an(-197165462))
-                .ad(StringTable.an(-197181117), String.Empty)
-                .ad(StringTable.an(-197181104), String.Empty)
-                .ad(StringTable.an(-197181076), String.Empty)
-                .ad(StringTable.an(-197181177), String.Empty)
-                .ad(StringTable.an(-197181164), String.Empty)
-                .ad(StringTable.an(-197181214), String.Empty)
-                .ad(StringTable.an(-197181250), SymbolName)
-                .ad(StringTable.an(-197181430), StringTable.an(-197180442))
+                .Add(StringTable.an(-197165418), String.Empty)
+                .Add(StringTable.an(-197165402), StringTable.an(-197165400))
+                .Add(StringTable.an(-197165380), String.Empty)
+                .Add(StringTable.an(-197165492), String.Empty)
+                .Add(StringTable.an(-197165478), StringTable.an(-197165462))
+                .Add(StringTable.an(-197165455), String.Empty)
+                .Add(StringTable.an(-197165553), String.Empty)
+                .Add(StringTable.an(-197165538), String.Empty)
+                .Add(StringTable.an(-197165528), String.Empty)
+                .Add(StringTable.an(-197180977), String.Empty)
+                .Add(StringTable.an(-197180964), String.Empty)
+                .Add(StringTable.an(-197180938), String.Empty)
+                .Add(StringTable.an(-197181055), String.Empty)
+                .Add(StringTable.an(-197181019), StringTable.an(-197165462))
+                .Add(StringTable.an(-197181002), StringTable.an(-197165462))
+                .Add(StringTable.an(-197181117), String.Empty)
+                .Add(StringTable.an(-197181104), String.Empty)
+                .Add(StringTable.an(-197181076), String.Empty)
+                .Add(StringTable.an(-197181177), String.Empty)
+                .Add(StringTable.an(-197181164), String.Empty)
+                .Add(StringTable.an(-197181214), String.Empty)
+                .Add(StringTable.an(-197181250), SymbolName)
+                .Add(StringTable.an(-197181430), StringTable.an(-197180442))
             End With
-            ' ad() with no arguments returns the accumulated fields as the body bytes.
-            Return parameters.ad()
+            ' GetBytes returns the accumulated fields as the body bytes.
+            Return parameters.GetBytes()
         End Function
 
     End Class
