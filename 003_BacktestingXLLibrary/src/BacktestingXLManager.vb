@@ -503,24 +503,23 @@ Public Class BacktestingXLManager
         GotoLastCell = startAddress
         On Error GoTo badCell
         GotoLastCell = startAddress
-        ' 11 is Excel's xlCellTypeLastCell, the bottom-right corner of the used range. That corner
+        ' xlCellTypeLastCell is the bottom-right corner of the used range. That corner
         ' can lie beyond the real data after cells are cleared or only formatted.
-        Dim xlCellTypeLastCell As Integer = 11
-        Dim XlFindLookIn As Integer
+        Dim searchByRows As Integer
         ' This value goes into the SearchOrder argument of Find, where 1 means search by rows. It
         ' is used to get the last filled row.
-        XlFindLookIn = 1
-        Dim XlFindLookAt As Integer
+        searchByRows = 1
+        Dim searchByColumns As Integer
         ' This value also goes into the SearchOrder argument, where 2 means search by columns. It
         ' is used to get the last filled column.
-        XlFindLookAt = 2
+        searchByColumns = 2
         Dim XlSearchDirection As Integer
         ' 2 is xlPrevious. Searching backwards for "*" from the used-range corner wraps round to
         ' the last non-empty cell.
         XlSearchDirection = 2
         Dim lastcellcontent As String
         With tmpSheet
-            GotoLastCell = .Range(startAddress).SpecialCells(xlCellTypeLastCell).Address(False, False)
+            GotoLastCell = .Range(startAddress).SpecialCells(Excel.XlCellType.xlCellTypeLastCell).Address(False, False)
             lastcellcontent = .Range(GotoLastCell).value
             ' A last cell of A1 means the sheet is empty or only A1 is used, so no search is
             ' needed.
@@ -536,18 +535,18 @@ Public Class BacktestingXLManager
                     Dim lastCellRowNumber As Integer
                     Dim lastCellColumnNumber As Integer
                     ' Find the last real row
-                    lastCellRowNumber = .Cells.Find("*", .Cells.SpecialCells(xlCellTypeLastCell),
-                    System.Reflection.Missing.Value, System.Reflection.Missing.Value, XlFindLookIn,
+                    lastCellRowNumber = .Cells.Find("*", .Cells.SpecialCells(Excel.XlCellType.xlCellTypeLastCell),
+                    System.Reflection.Missing.Value, System.Reflection.Missing.Value, searchByRows,
                     XlSearchDirection, System.Reflection.Missing.Value, System.Reflection.Missing.Value).Row
                     ' Find the last real column
-                    lastCellColumnNumber = .Cells.Find("*", .Cells.SpecialCells(xlCellTypeLastCell),
-                    System.Reflection.Missing.Value, System.Reflection.Missing.Value, XlFindLookAt,
+                    lastCellColumnNumber = .Cells.Find("*", .Cells.SpecialCells(Excel.XlCellType.xlCellTypeLastCell),
+                    System.Reflection.Missing.Value, System.Reflection.Missing.Value, searchByColumns,
                     XlSearchDirection, System.Reflection.Missing.Value, System.Reflection.Missing.Value).Column
                     GotoLastCell = .Cells(lastCellRowNumber, lastCellColumnNumber).Address(False, False)
                 Else
                     ' This repeats the SpecialCells lookup from above, which is right when the
                     ' corner cell holds data.
-                    GotoLastCell = .Range(startAddress).SpecialCells(xlCellTypeLastCell).Address(False, False)
+                    GotoLastCell = .Range(startAddress).SpecialCells(Excel.XlCellType.xlCellTypeLastCell).Address(False, False)
                 End If
             End If
         End With
