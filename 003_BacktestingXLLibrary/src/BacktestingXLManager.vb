@@ -429,8 +429,8 @@ Public Class BacktestingXLManager
             Dim tmpWorkbook As Microsoft.Office.Interop.Excel.Workbook
             Dim tmpWorkSheet As Microsoft.Office.Interop.Excel.Worksheet
             Dim fullCellRange As String
-            Dim UnpackedRowNumber As Int32
-            Dim UnpackedCollumnNumber As Int32
+            Dim LastRowNumber As Int32
+            Dim LastColumnNumber As Int32
             Dim cellcontent As String
             Dim numberOfHeadersRows As Int32 = 4
             'Номера Колонок
@@ -452,10 +452,10 @@ Public Class BacktestingXLManager
                     'Определение последней заполненной строки
                     fullCellRange = GotoLastCell(tmpWorkSheet, "A1")
                     'Номера последней заполненной строки и колонки
-                    UnpackedRowNumber = .Range(fullCellRange).Row
-                    UnpackedCollumnNumber = .Range(fullCellRange).Column
-                    For i = 1 To UnpackedRowNumber
-                        For j = 1 To UnpackedCollumnNumber
+                    LastRowNumber = .Range(fullCellRange).Row
+                    LastColumnNumber = .Range(fullCellRange).Column
+                    For i = 1 To LastRowNumber
+                        For j = 1 To LastColumnNumber
                             ' Cells are counted from A1, so (i, j) is the absolute row and column.
                             ' Upper-casing both sides makes the match case-insensitive.
                             cellcontent = UCase(tmpWorkSheet.Range("A1").Cells.Item(i, j).value)
@@ -630,11 +630,11 @@ badCell:
             listGroups.Clear()
             Dim item As String
             For Each item In listGroupsArray
-                Dim compressList As String = Nothing
+                Dim groupName As String = Nothing
                 ' Each key in [macrogroups] holds the name of a group section, and that name is
                 ' kept.
-                If Not String.IsNullOrEmpty(item) Then compressList = IniFile.INIRead("macrogroups", item, "")
-                If Not String.IsNullOrEmpty(compressList) Then listGroups.Add(compressList)
+                If Not String.IsNullOrEmpty(item) Then groupName = IniFile.INIRead("macrogroups", item, "")
+                If Not String.IsNullOrEmpty(groupName) Then listGroups.Add(groupName)
             Next
 
             'добавление в hashtabale
@@ -643,20 +643,20 @@ badCell:
             For Each group In listGroups
                 ' A group's value is the text of all keys in its section joined line by line, in
                 ' key order. For example, keys a=X and b=Y give "X" & vbNewLine & "Y" & vbNewLine.
-                Dim ListPurposes As String() = Split(IniFile.INIRead(group).TrimEnd(ChrW(0)), vbNullChar)
-                Dim StringPurposes As String = Nothing
-                For Each itemPurposes In ListPurposes
-                    Dim listnames As String = Nothing
-                    If Not String.IsNullOrEmpty(itemPurposes) Then listnames = IniFile.INIRead(group, itemPurposes, "")
+                Dim keyNames As String() = Split(IniFile.INIRead(group).TrimEnd(ChrW(0)), vbNullChar)
+                Dim templateText As String = Nothing
+                For Each keyName In keyNames
+                    Dim keyValue As String = Nothing
+                    If Not String.IsNullOrEmpty(keyName) Then keyValue = IniFile.INIRead(group, keyName, "")
                     ' A missing value is read as "" by default, giving an empty line. An empty key
                     ' name gives a line with a single space. Either way each key keeps its own
                     ' line.
-                    If Not listnames Is Nothing Then StringPurposes = StringPurposes & listnames & vbNewLine Else StringPurposes = StringPurposes & " " & vbNewLine
+                    If Not keyValue Is Nothing Then templateText = templateText & keyValue & vbNewLine Else templateText = templateText & " " & vbNewLine
                 Next
                 If Not String.IsNullOrEmpty(group) Then
                     ' When a group name is repeated, only the first occurrence is kept.
                     If Not Table.ContainsKey(group) Then
-                        Table.Add(group, StringPurposes)
+                        Table.Add(group, templateText)
                     End If
                 End If
             Next
