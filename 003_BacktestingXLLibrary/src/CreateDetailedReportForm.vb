@@ -323,14 +323,14 @@ Public Class CreateDetailedReportForm
         Try
 
             Dim AddressHeaderDate As String = Nothing
-            Dim DataBookWSHeaderRow As String = Nothing
-            Dim DataBookWSStartDataColumn As String = Nothing
-            Dim DataBookWSStartDataRow As String = Nothing
-            Dim DataBookVBProjectComponentName As String = Nothing
+            Dim AddressHeaderOpen As String = Nothing
+            Dim AddressHeaderHigh As String = Nothing
+            Dim AddressHeaderLow As String = Nothing
+            Dim AddressHeaderClose As String = Nothing
 
-            Dim DataBookName As String = Nothing
-            Dim DataSheetName As String = Nothing
-            Dim DataStartCell As String = Nothing
+            Dim AddressHeaderVolume As String = Nothing
+            Dim AddressHeaderAdjClose As String = Nothing
+            Dim AddressHeaderOpenInt As String = Nothing
 
             Dim CreateRecord As Boolean = Nothing
 
@@ -366,8 +366,8 @@ Public Class CreateDetailedReportForm
                         ' A sheet is listed only when this check returns True and yields a header
                         ' address. That address is shown in Column8 and later passed on as the
                         ' data start cell.
-                        If BacktestingXLManager.ObrabotkaWorkBookHeaderSheet(WorkBookName, WorkSheetName, AddressHeaderDate, DataBookWSHeaderRow,
-                              DataBookWSStartDataColumn, DataBookWSStartDataRow, DataBookVBProjectComponentName, DataBookName, DataSheetName, DataStartCell) Then
+                        If BacktestingXLManager.ObrabotkaWorkBookHeaderSheet(WorkBookName, WorkSheetName, AddressHeaderDate, AddressHeaderOpen,
+                              AddressHeaderHigh, AddressHeaderLow, AddressHeaderClose, AddressHeaderVolume, AddressHeaderAdjClose, AddressHeaderOpenInt) Then
                             If Not AddressHeaderDate Is Nothing Then
 
                                 ' A row starts checked only when sheet, workbook and address all
@@ -434,15 +434,15 @@ Public Class CreateDetailedReportForm
 
                                 Dim ComponentName As String = VBComponent.Name
 
-                                Dim CurrentColumn As Integer = 1
+                                Dim StrategyNumber As Integer = 1
 
                                 ' Tries the fixed code names " Strategy01" through " Strategy99".
                                 ' For example, 7 gives " Strategy07". The leading space means the
                                 ' text must follow a space, as in "Sub Strategy07".
-                                Do While Not CurrentColumn > 99
+                                Do While Not StrategyNumber > 99
 
                                     'Перебираем каждый столбуц.
-                                    Dim StrategyCodeName As String = " Strategy" & Format(CurrentColumn, "00")
+                                    Dim StrategyCodeName As String = " Strategy" & Format(StrategyNumber, "00")
 
                                     ' Plain, case-insensitive, non-whole-word search over every
                                     ' line and columns 1 to 9999 of the module. A hit only shows
@@ -481,7 +481,7 @@ Public Class CreateDetailedReportForm
                                         'Конец проверки 
                                     End If
 
-                                    CurrentColumn += 1
+                                    StrategyNumber += 1
 
                                 Loop
 
@@ -818,9 +818,9 @@ Public Class CreateDetailedReportForm
         With DataGridViewStrategy
 
             'Перебираем все строки (Стратегии)
-            For IndexDataGridViewAllDataSeries As Integer = 1 To .Rows.Count
+            For IndexDataGridViewStrategy As Integer = 1 To .Rows.Count
 
-                If .Item("Column4", IndexDataGridViewAllDataSeries - 1).Value = True Then
+                If .Item("Column4", IndexDataGridViewStrategy - 1).Value = True Then
                     StrategyOk = True
                     Exit For
                 End If
