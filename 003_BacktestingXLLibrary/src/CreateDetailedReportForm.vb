@@ -111,7 +111,7 @@ Public Class CreateDetailedReportForm
                 Dim strRefName As String = Nothing
 
                 'Узнаем имя подключаемой ссылки @Libraries@
-                strRefName = myReferences.Item(IndexReferens).Name.ToString
+                strRefName = myReferences.Item(IndexReferens).Name
 
                 ' Если эта ссылка уже подключена к выбраной книги, то выходим из цикла.	
                 If StrComp("BacktestingXLpro", strRefName, CompareMethod.Text) = 0 Then
@@ -356,12 +356,12 @@ Public Class CreateDetailedReportForm
                 For Each WB As Microsoft.Office.Interop.Excel.Workbook In MyExcelProperties.MyExcel.Workbooks
 
                     'Имя книги.
-                    WorkBookName = WB.Name.ToString
+                    WorkBookName = WB.Name
 
                     For Each WS As Microsoft.Office.Interop.Excel.Worksheet In WB.Worksheets
 
                         'Присваиваем имя листа
-                        WorkSheetName = WS.Name.ToString
+                        WorkSheetName = WS.Name
 
                         ' A sheet is listed only when this check returns True and yields a header
                         ' address. That address is shown in Column8 and later passed on as the
@@ -420,7 +420,7 @@ Public Class CreateDetailedReportForm
                 For Each WB As Microsoft.Office.Interop.Excel.Workbook In MyExcelProperties.MyExcel.Workbooks
 
                     'Имя книги.
-                    WorkBookName = WB.Name.ToString
+                    WorkBookName = WB.Name
 
                     For Each VBComponent As Microsoft.Vbe.Interop.VBComponent In WB.VBProject.VBComponents
 
@@ -656,9 +656,6 @@ Public Class CreateDetailedReportForm
         Dim ResultFunction As Boolean = False
 
         Try
-            Dim Line As String = Nothing
-            Dim ResultText As String = Nothing
-
             With currentVBComponent.CodeModule
 
                 'Узнаем номер первой строки процедуры.

@@ -208,7 +208,7 @@ Public Class DetailedReportProgressWindowForm
             'Check Trade Strategy
             Dim ErrText As String = MyExcelProperties.MyExcel.Application.Run(namerun & "CheckTrades")
             If 0 < ErrText.Length Then
-                MsgBox(ErrText.ToString, vbCritical, "BacktestingXL Pro")
+                MsgBox(ErrText, vbCritical, "BacktestingXL Pro")
                 GoTo Continue1
             End If
 

@@ -233,7 +233,7 @@ Public Class EditingVBE
             ' The References collection is one-based.
             For Counter As Integer = 1 To References.Count
                 Dim NameReference As String = Nothing
-                NameReference = References.Item(Counter).Name().ToString
+                NameReference = References.Item(Counter).Name()
 
                 ' The reference is matched by its project name, case-insensitively, not by file
                 ' name.

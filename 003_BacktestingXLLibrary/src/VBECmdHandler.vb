@@ -120,7 +120,7 @@ Public Class VBECmdHandler
 
         IsCommandBars = False
         Try
-            Dim s As String = MyExcel.Application.VBE.CommandBars(Name).Name.ToString
+            Dim s As String = MyExcel.Application.VBE.CommandBars(Name).Name
             If s.Length > 0 Then
                 IsCommandBars = True
             End If
