@@ -94,8 +94,7 @@ Public Class EditingText
     ''' toggles the in-string state, so a doubled "" inside a string leaves it unchanged. Example:
     ''' for x = "it's" ' note it returns 12.
     ''' </summary>
-    Private Function ProcessingCommentarary(ByRef vText As Object) As Integer
-        Dim pointQuotes As Integer
+    Private Function ProcessingCommentary(ByRef vText As Object) As Integer
         Dim pointComment As Integer = 0
         Dim index As Integer
         Dim signQuotes As Boolean
@@ -150,7 +149,6 @@ Public Class EditingText
         Dim strAfter As String = Nothing
         Dim wordCmd As String = Nothing
         Dim wordKey As String = Nothing
-        Dim Count As Integer
         Dim locBefore As Integer
         Dim locAfter As Integer
         Dim lenKey As Integer
@@ -442,27 +440,22 @@ Public Class EditingText
     ''' FormatTextComponent returns the text untouched.
     ''' </summary>
     Public Function RunFormatText(inputText As String) As String
-        Dim retFormatText As String
         RunFormatText = inputText
         Try
-            retFormatText = FormatTextComponent(inputText)
-            RunFormatText = retFormatText
+            RunFormatText = FormatTextComponent(inputText)
         Catch e As Exception
         End Try
     End Function
 
     Private Function FormatTextComponent(vText As String) As String
         FormatTextComponent = Nothing
-        Dim strBefore As String, strAfter As String
         Dim point1 As Integer, point2 As Integer, point3 As Integer
-        Dim chrBefore As String
-        Dim chrAdditional As String
         Dim retVal As String
         Dim signColon As Boolean
         Dim signUnderline As Boolean
         Dim Count As Integer
         Dim myRowsColon As List(Of String)
-        Dim KeyLabel As Integer
+        Dim commentStart As Integer
         Dim mText2() As String
         Dim newText As List(Of String)
         Dim Item As String
@@ -505,14 +498,14 @@ Public Class EditingText
 
                     ' Position of the comment's apostrophe, or 0; only the code part before it
                     ' goes through colon splitting.
-                    KeyLabel = ProcessingCommentarary(vRow)
+                    commentStart = ProcessingCommentary(vRow)
 
                     signUnderline = False
 
                     ' ProcessingColon
 
-                    If KeyLabel > 0 Then
-                        myRowsColon = ProcessingColon(Mid(vRow, 1, KeyLabel - 1))
+                    If commentStart > 0 Then
+                        myRowsColon = ProcessingColon(Mid(vRow, 1, commentStart - 1))
 
                     Else
                         myRowsColon = ProcessingColon(vRow)
@@ -549,8 +542,8 @@ Public Class EditingText
 
                         ' The comment text from the apostrophe on is appended to the same output
                         ' line as the last statement.
-                        If KeyLabel > 0 Then
-                            retVal &= Mid(vRow, KeyLabel) & vbCrLf
+                        If commentStart > 0 Then
+                            retVal &= Mid(vRow, commentStart) & vbCrLf
                             signUnderline = True
                         Else
                             retVal &= vbCrLf
@@ -564,7 +557,7 @@ Public Class EditingText
 
                     ' A comment whose code part produced no output is written on its own line at
                     ' the current level.
-                    If KeyLabel > 0 And signUnderline = False Then
+                    If commentStart > 0 And signUnderline = False Then
 
                         If TabCharacters Then
                             retVal &= Space(point2 * directionNext)
@@ -574,7 +567,7 @@ Public Class EditingText
                             retVal &= Space(point2 * Me.QuantityCharacters)
                         End If
 
-                        retVal &= Mid(vRow, KeyLabel) & vbCrLf
+                        retVal &= Mid(vRow, commentStart) & vbCrLf
                     End If
 
                     point1 += 1
@@ -658,7 +651,6 @@ Public Class EditingText
         Dim retVal As String = sLine
         Dim point1 As Integer
         Dim cText As String
-        Dim nText As String
         Dim newText As String
         Try
             point1 = 1
@@ -741,7 +733,6 @@ Public Class EditingText
     ''' </summary>
     Private Function ProcessingSpace(ByRef vText As String, Optional Start As Integer = 1) As Integer
         Dim pointSpace As Integer
-        Dim index As Integer
         Dim signQuotes As Boolean
         Dim oneChar As String
 
