@@ -55,10 +55,10 @@ Public Class EditingStrategy
         Dim mysStr As String
         Dim astr As String
         Dim bvis, mystBool As Boolean
-        Dim i, impr, numimp As Integer
+        Dim i, bookIndex, bookCount As Integer
 
         ' Defaults to the first list item when the strategy workbook is not found.
-        impr = 1
+        bookIndex = 1
         Dim cmbx As CommandBarComboBox
         Dim cmBxCtrl As Object
         Dim VBIsMine As Boolean = My.Settings.VBIsMine
@@ -126,18 +126,18 @@ Public Class EditingStrategy
         cmBxCtrl = AddNewControl(c_BacktestingXLCmds, MLString.ml_string(160, "Workbook:"), 0, "ChangeBook", CtrlType:=MsoControlType.msoControlDropdown, CtrlBeginGroup:=True, CtrlStyle:=MsoButtonStyle.msoButtonIcon)
         cmbx = DirectCast(cmBxCtrl, CommandBarComboBox)
         cmbx.Tag = "ChangeBook"
-        numimp = oExcel.Workbooks.Count
-        For i = 1 To numimp
+        bookCount = oExcel.Workbooks.Count
+        For i = 1 To bookCount
             If Not oExcel.Workbooks(i).IsAddin() Then
                 astr = " " & oExcel.Workbooks(i).Name
                 cmbx.AddItem(astr)
                 If oExcel.Workbooks(i).Name = EditingStrategy.StrategyWorkBook Then
-                    impr = cmbx.ListCount
+                    bookIndex = cmbx.ListCount
                 End If
             End If
         Next i
         ' CommandBarComboBox list indexes start at 1.
-        cmbx.ListIndex = impr
+        cmbx.ListIndex = bookIndex
         cmbx.Width = 200
 
         oExcel = Nothing
