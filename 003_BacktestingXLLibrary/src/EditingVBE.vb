@@ -166,7 +166,7 @@ Public Class EditingVBE
                 End If
 
                 '' компиляция маркоса
-                If Me.RunCompileMactos = False Then
+                If Me.RunCompileMacros = False Then
                     SaveTextStrategy = backEnum.IndexCodeSaveReturn.indexErrorCodeCompile
                     Exit Function
                 End If
@@ -182,8 +182,8 @@ Public Class EditingVBE
     End Function
 
     '' ============= ================== =============
-    Private Function RunCompileMactos() As Boolean
-        RunCompileMactos = False
+    Private Function RunCompileMacros() As Boolean
+        RunCompileMacros = False
         Try
             'Use Application VBA's Run function
             With MyExcelProperties.MyExcel.Application
@@ -191,14 +191,14 @@ Public Class EditingVBE
                 ' 1.xlsm'!Strategy02.
                 .Run("'" & Me.StrategyWorkBook & "'" & "!" & Me.StrategyCodeName) 'Run macro
             End With
-            RunCompileMactos = True
+            RunCompileMacros = True
         Catch ex1 As System.Exception
         End Try
     End Function
 
 
     '' ============= ================== =============
-    Private Function RunCompileMactosTest() As Boolean
+    Private Function RunCompileMacrosTest() As Boolean
         Try
             Dim ms As Object = CreateObject("MSScriptControl.ScriptControl")
 
