@@ -15,38 +15,32 @@ Public Class CommandOperatorForm
 
     Property TextCommand As String
     Private Sub CommandOperatorForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        Dim Settings = My.Settings
         Me.Location = FormLocationValue
 
         LoadFields()
         ComboBoxField.Text = ""
-
-        Settings = Nothing
     End Sub
     Private Sub LoadFields()
         Try
-            Dim WorkDiap As List(Of String)
-            WorkDiap = New List(Of String)()
-            WorkDiap.Clear()
+            Dim fieldList As List(Of String)
+            fieldList = New List(Of String)()
+            fieldList.Clear()
             For Each itm As String In OperandListField
                 ' Entries containing a double quote are left out of the target list only. The
                 ' value list below still gets the full OperandList.
-                Dim chrt As Integer = InStr(itm, """")
-                If (chrt > 0) Then
+                Dim quotePosition As Integer = InStr(itm, """")
+                If (quotePosition > 0) Then
                     Continue For
                 End If
-                WorkDiap.Add(itm)
+                fieldList.Add(itm)
             Next
-            BacktestingXLManager.LoadComboBoxOfList(ComboBoxField, WorkDiap)
+            BacktestingXLManager.LoadComboBoxOfList(ComboBoxField, fieldList)
             BacktestingXLManager.LoadComboBoxOfList(ComboBoxArg2IF, OperandList)
         Catch ex As Exception
 
         End Try
     End Sub
     Private Sub SaveAppSettings()
-        Dim Settings = My.Settings
-
-        Settings = Nothing
     End Sub
     Public Sub New()
         ' Этот вызов является обязательным для конструктора.
