@@ -119,7 +119,7 @@ Public Class CommandIfForm
 #Region "Check Functions"
 
     ''' <summary> Check Combox empty or null </summary>
-    Private Function CheckComboBoxNullOrEmpty(ByRef FieldTextBox As ComboBox, ByRef FielfLabel As Label) As Boolean
+    Private Function CheckComboBoxNullOrEmpty(ByRef FieldTextBox As ComboBox, ByRef FieldLabel As Label) As Boolean
 
         ' Initialization variable for check result
         Dim result As Boolean = False
@@ -128,7 +128,7 @@ Public Class CommandIfForm
         If String.IsNullOrEmpty(FieldTextBox.Text) Then
 
             ' Echo Error
-            ErrorProvider.SetError(FieldTextBox, Replace(TextErrorField, "TEXTREPLICATE", FielfLabel.Text))
+            ErrorProvider.SetError(FieldTextBox, Replace(TextErrorField, "TEXTREPLICATE", FieldLabel.Text))
 
         Else
             ' Echo Reset Error

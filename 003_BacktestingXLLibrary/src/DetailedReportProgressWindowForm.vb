@@ -301,15 +301,15 @@ Continue1:
 
     End Function
 
-    Private Sub UpdateWindow(tmpCURReport As Integer)
+    Private Sub UpdateWindow(currentReport As Integer)
         Try
             ' Step count of the report, matching the UpdateWindow calls in StartProcess.
             Dim Total As Integer = 12
             Application.DoEvents()
-            TextBoxCompletedReports.Text = tmpCURReport.ToString
+            TextBoxCompletedReports.Text = currentReport.ToString
             TextBoxTotalReportsToCreate.Text = Total.ToString
             ' Truncates rather than rounds: step 5 gives 5 / 12 * 100 = 41.67, shown as "41 %".
-            TextBoxPercentComplete.Text = Int(tmpCURReport / Total * 100) & " %"
+            TextBoxPercentComplete.Text = Int(currentReport / Total * 100) & " %"
             Application.DoEvents()
 
         Catch ex As Exception

@@ -59,9 +59,9 @@ Public Class EditManagerForm
                 ' CompareMethod.Text ignores case. For an existing strategy the baseline is
                 ' Nothing, which StrComp treats as an empty string, so any non-empty text prompts
                 ' here.
-                Dim responce As MsgBoxResult = MsgBox(TextErrorSaveStrategy, CType(vbYesNo + vbInformation, MsgBoxStyle), "BacktestingXL Pro")
+                Dim response As MsgBoxResult = MsgBox(TextErrorSaveStrategy, CType(vbYesNo + vbInformation, MsgBoxStyle), "BacktestingXL Pro")
 
-                If responce = MsgBoxResult.Yes Then
+                If response = MsgBoxResult.Yes Then
                     ' Answering Yes keeps the form open so the text can still be saved. Settings
                     ' are then not written, because the Exit Sub skips SaveAppSettings.
                     e.Cancel = True
@@ -279,7 +279,7 @@ Public Class EditManagerForm
     ''' </summary>
     Private Function CheckSelectionStart() As Boolean
 
-        Dim _arg As Boolean = False
+        Dim result As Boolean = False
 
         Try
 
@@ -295,14 +295,14 @@ Public Class EditManagerForm
                 MsgBox(TextErrorPozitionCursor, MsgBoxStyle.Information, "BacktestingXL Pro")
                 Me.RichTextBoxView.Focus()
             Else
-                _arg = True
+                result = True
             End If
 
         Catch ex As Exception
 
         End Try
 
-        Return _arg
+        Return result
     End Function
 
     ''' <summary>

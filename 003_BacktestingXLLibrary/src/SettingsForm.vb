@@ -302,23 +302,23 @@ Public Class SettingsForm
         Me.Close()
     End Sub
 
-    Private Function CheckTextBox(ByRef FieldTextBox As TextBox, ByRef FielfLabel As Label) As Boolean
+    Private Function CheckTextBox(ByRef FieldTextBox As TextBox, ByRef FieldLabel As Label) As Boolean
 
-        Dim StrValueReturn As Boolean = False
+        Dim result As Boolean = False
 
         ' IsNullOrEmpty lets a header made only of spaces pass.
         If String.IsNullOrEmpty(FieldTextBox.Text) Then
             Me.TabControl1.SelectedTab = TabPage4
             ' The TEXTREPLICATE placeholder in the message is replaced by the label text of the
             ' failing field.
-            Me.ErrorProvider.SetError(FieldTextBox, Replace(BacktestingXLManager.TextErrorField, "TEXTREPLICATE", FielfLabel.Text))
+            Me.ErrorProvider.SetError(FieldTextBox, Replace(BacktestingXLManager.TextErrorField, "TEXTREPLICATE", FieldLabel.Text))
         Else
             ' An empty string clears the error icon for this field.
             Me.ErrorProvider.SetError(FieldTextBox, String.Empty)
-            StrValueReturn = True
+            result = True
         End If
 
-        Return StrValueReturn
+        Return result
 
     End Function
 
@@ -326,13 +326,13 @@ Public Class SettingsForm
     ''' Commissions and initial capital are saved as numbers: an empty or non-numeric box shows
     ''' the field's error on the first tab and blocks the save.
     ''' </summary>
-    Private Function CheckNumberBox(ByRef FieldTextBox As TextBox, ByRef FielfLabel As Label) As Boolean
+    Private Function CheckNumberBox(ByRef FieldTextBox As TextBox, ByRef FieldLabel As Label) As Boolean
         If IsNumeric(FieldTextBox.Text) Then
             Me.ErrorProvider.SetError(FieldTextBox, String.Empty)
             Return True
         End If
         Me.TabControl1.SelectedTab = TabPage1
-        Me.ErrorProvider.SetError(FieldTextBox, Replace(BacktestingXLManager.TextErrorField, "TEXTREPLICATE", FielfLabel.Text))
+        Me.ErrorProvider.SetError(FieldTextBox, Replace(BacktestingXLManager.TextErrorField, "TEXTREPLICATE", FieldLabel.Text))
         Return False
     End Function
 
@@ -341,8 +341,8 @@ Public Class SettingsForm
     End Sub
 
     Private Sub RestoreDefaultSettings()
-        Dim DialogResult = MsgBox(ml_string(163, "Do you want to restore all your current settings to default?"), MsgBoxStyle.YesNo, "BacktestingXL Pro")
-        If DialogResult = MsgBoxResult.Yes Then
+        Dim answer = MsgBox(ml_string(163, "Do you want to restore all your current settings to default?"), MsgBoxStyle.YesNo, "BacktestingXL Pro")
+        If answer = MsgBoxResult.Yes Then
             ' LoadFields is run again after Reset so the controls show the default values.
             My.Settings.Reset()
             LoadFields()
