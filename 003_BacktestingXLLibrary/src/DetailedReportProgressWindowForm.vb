@@ -59,13 +59,13 @@ Public Class DetailedReportProgressWindowForm
     Private Function StartProcess() As Boolean
 
         Dim ProcessFinish As Boolean = False
-        Dim namerun As String = "BacktestingXLpro.xlam!BacktestingProcedures."
-        Dim namerun2 As String = "BacktestingXLpro.xlam!ReportWorkBookProcess."
+        Dim backtestingProcedures As String = "BacktestingXLpro.xlam!BacktestingProcedures."
+        Dim reportWorkBookProcess As String = "BacktestingXLpro.xlam!ReportWorkBookProcess."
 
         Try
 
             ' Clears the macro-side state from any previous run before new settings are loaded.
-            MyExcelProperties.MyExcel.Application.Run(namerun & "DetailedReportResetVariables")
+            MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "DetailedReportResetVariables")
 
 
             Dim StrategyCodeNameForMacro As String = StrategyCodeName '// Code name code of the strategy - for .Run strategy
@@ -109,32 +109,32 @@ Public Class DetailedReportProgressWindowForm
             If stopProcess Then GoTo Continue1
 
             ' Load Settings for Detailed Report
-            MyExcelProperties.MyExcel.Application.Run(namerun & "LoadSettingsForDetailedReport", StrategyCodeNameForMacro, StrategyBookNameForMacro, DataBookNameAForMacro, DataSheetNameAForMacro, DataStartCellAForMacro, StrategyVBComponentNameForMacro)
+            MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "LoadSettingsForDetailedReport", StrategyCodeNameForMacro, StrategyBookNameForMacro, DataBookNameAForMacro, DataSheetNameAForMacro, DataStartCellAForMacro, StrategyVBComponentNameForMacro)
 
             If stopProcess Then GoTo Continue1
             ' Settings Parameter of the report
-            MyExcelProperties.MyExcel.Application.Run(namerun & "LoadSettingsParameterReport", Zoom, ChartPaletteSellIndex, ChartTypeSellIndex)
+            MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "LoadSettingsParameterReport", Zoom, ChartPaletteSellIndex, ChartTypeSellIndex)
             If stopProcess Then GoTo Continue1
             ' Settings Parameter of the report - parameters to display report
-            MyExcelProperties.MyExcel.Application.Run(namerun & "LoadSettingsParameterShowReport", CheckBoxShowZoomSortWindow, CheckBoxShowStrategyName, CheckBoxShowNetProfit, CheckBoxShowTotalNumberOfTrades, CheckBoxShowNumberOfWinningTrades, CheckBoxShowNumberOfLosingTrades, CheckBoxShowAverageWinLoss)
+            MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "LoadSettingsParameterShowReport", CheckBoxShowZoomSortWindow, CheckBoxShowStrategyName, CheckBoxShowNetProfit, CheckBoxShowTotalNumberOfTrades, CheckBoxShowNumberOfWinningTrades, CheckBoxShowNumberOfLosingTrades, CheckBoxShowAverageWinLoss)
             If stopProcess Then GoTo Continue1
             ' Settings Parameter of the testing - Parameters for the Backtest
-            MyExcelProperties.MyExcel.Application.Run(namerun & "LoadSettingsParameterTesting", BuyIndex, SellIndex, TextBoxInitialCapital, TextBoxCommissions, CheckBoxLongs, CheckBoxShorts, NumericUpDownDoNotLimitLongPositions, NumericUpDownDoNotLimitShortPositions, CheckBoxTrackEquity)
+            MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "LoadSettingsParameterTesting", BuyIndex, SellIndex, TextBoxInitialCapital, TextBoxCommissions, CheckBoxLongs, CheckBoxShorts, NumericUpDownDoNotLimitLongPositions, NumericUpDownDoNotLimitShortPositions, CheckBoxTrackEquity)
 
             If stopProcess Then GoTo Continue1
 
             ' Load Settings for last Detailed Report
-            MyExcelProperties.MyExcel.Application.Run(namerun & "LoadSettings")
+            MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "LoadSettings")
 
             If stopProcess Then GoTo Continue1
 
             'Load Data to the excel sheet
-            MyExcelProperties.MyExcel.Application.Run(namerun & "LoadData")
+            MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "LoadData")
 
             If stopProcess Then GoTo Continue1
 
             Dim ErrFinal As String
-            ErrFinal = MyExcelProperties.MyExcel.Application.Run(namerun & "ReadErrorMessageBacktesting")
+            ErrFinal = MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "ReadErrorMessageBacktesting")
             ' Any non-empty message from loading stops the run before the backtest starts.
             If Len(ErrFinal) > 0 Then
                 MsgBox(ErrFinal, vbCritical, "BacktestingXL Pro")
@@ -148,11 +148,11 @@ Public Class DetailedReportProgressWindowForm
             ' Processing
             '''''''''''''''''''''''''''''''''''''''''''''''
 
-            MyExcelProperties.MyExcel.Application.Run(namerun & "BasicBacktest")
+            MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "BasicBacktest")
 
             If stopProcess Then GoTo Continue1
 
-            Dim CountData As Object = MyExcelProperties.MyExcel.Application.Run(namerun & "CountDataArrayA")
+            Dim CountData As Object = MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "CountDataArrayA")
 
             ' Zero or fewer data rows ends the run here. This also keeps the progress bar range
             ' valid, because Minimum 1 must not exceed Maximum.
@@ -182,31 +182,31 @@ Public Class DetailedReportProgressWindowForm
 
                 ' The order matters: reset skip, set today's index, and log skip state with
                 ' different text before and after the strategy macro runs.
-                MyExcelProperties.MyExcel.Application.Run(namerun & "SkipDay_False")
-                MyExcelProperties.MyExcel.Application.Run(namerun & "Today_Index", i)
-                MyExcelProperties.MyExcel.Application.Run(namerun & "SkipDay_Today", " до .Run стратегии ")
+                MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "SkipDay_False")
+                MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "Today_Index", i)
+                MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "SkipDay_Today", " до .Run стратегии ")
                 ' A second check skips the strategy call if Stop was pressed during the setup
                 ' calls.
                 If stopProcess Then GoTo Continue1
                 ' The workbook name is quoted, so names containing spaces still resolve.
                 MyExcelProperties.MyExcel.Application.Run("'" & StrategyBookNameForMacro & "'!" & StrategyCodeNameForMacro)
-                MyExcelProperties.MyExcel.Application.Run(namerun & "SkipDay_Today", " после .Run стратегии ")
+                MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "SkipDay_Today", " после .Run стратегии ")
             Next
 
             ' Sets the index one past the last row before ProcessSignals. For example, 250 rows
             ' gives 251.
             Dim iCurrentData As Integer = CountData + 1
-            MyExcelProperties.MyExcel.Application.Run(namerun & "Today_Index", iCurrentData)
+            MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "Today_Index", iCurrentData)
 
             Application.DoEvents()
             If stopProcess Then GoTo Continue1
 
-            MyExcelProperties.MyExcel.Application.Run(namerun & "ProcessSignals")
+            MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "ProcessSignals")
 
             If stopProcess Then GoTo Continue1
 
             'Check Trade Strategy
-            Dim ErrText As String = MyExcelProperties.MyExcel.Application.Run(namerun & "CheckTrades")
+            Dim ErrText As String = MyExcelProperties.MyExcel.Application.Run(backtestingProcedures & "CheckTrades")
             If 0 < ErrText.Length Then
                 MsgBox(ErrText, vbCritical, "BacktestingXL Pro")
                 GoTo Continue1
@@ -215,74 +215,74 @@ Public Class DetailedReportProgressWindowForm
             If stopProcess Then GoTo Continue1
 
             ' Set report workbook
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "SetReportWorkbook")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "SetReportWorkbook")
 
             Application.DoEvents()
             If stopProcess Then GoTo Continue1
 
             ' Detailed Report
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "DetailedReport")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "DetailedReport")
 
             If stopProcess Then GoTo Continue1
 
             ' Sheet numbers 1 to 12 must stay in step with Total in UpdateWindow.
             UpdateWindow(1)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "AddReportSheetSTRATEGYCODE")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "AddReportSheetSTRATEGYCODE")
 
             If stopProcess Then GoTo Continue1
 
             UpdateWindow(2)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "AddReportSheetSETTINGS")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "AddReportSheetSETTINGS")
 
             If stopProcess Then GoTo Continue1
 
             UpdateWindow(3)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "AddReportSheetSIGNALS")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "AddReportSheetSIGNALS")
 
             If stopProcess Then GoTo Continue1
 
             UpdateWindow(4)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "AddReportSheetTRADESCHRONOLOGICALLY")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "AddReportSheetTRADESCHRONOLOGICALLY")
 
             If stopProcess Then GoTo Continue1
 
             UpdateWindow(5)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "AddReportSheetTRADES")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "AddReportSheetTRADES")
 
             If stopProcess Then GoTo Continue1
 
             UpdateWindow(6)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "AddReportSheetDATASERIESd")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "AddReportSheetDATASERIESd")
 
             If stopProcess Then GoTo Continue1
 
             UpdateWindow(7)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "AddReportSheetDATASERIESc")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "AddReportSheetDATASERIESc")
 
             If stopProcess Then GoTo Continue1
 
             UpdateWindow(8)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "AddReportSheetDATASERIESb")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "AddReportSheetDATASERIESb")
 
             If stopProcess Then GoTo Continue1
 
             UpdateWindow(9)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "AddReportSheetDATASERIESa")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "AddReportSheetDATASERIESa")
 
             If stopProcess Then GoTo Continue1
 
             UpdateWindow(10)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "AddReportSheetSUMMARY")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "AddReportSheetSUMMARY")
 
             If stopProcess Then GoTo Continue1
 
             UpdateWindow(11)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "RemoveNotMinePages")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "RemoveNotMinePages")
 
             If stopProcess Then GoTo Continue1
 
             UpdateWindow(12)
-            MyExcelProperties.MyExcel.Application.Run(namerun2 & "EndReportWorkbook")
+            MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "EndReportWorkbook")
             ProcessFinish = True
 
         Catch ex As Exception
@@ -295,7 +295,7 @@ Public Class DetailedReportProgressWindowForm
 ' here.
 Continue1:
 
-        MyExcelProperties.MyExcel.Application.Run(namerun2 & "EndReportWorkbook")
+        MyExcelProperties.MyExcel.Application.Run(reportWorkBookProcess & "EndReportWorkbook")
 
         Return ProcessFinish
 
