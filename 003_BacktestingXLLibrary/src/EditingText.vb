@@ -152,7 +152,7 @@ Public Class EditingText
         Dim locBefore As Integer
         Dim locAfter As Integer
         Dim lenKey As Integer
-        Const directionNext As Integer = 4
+        Const tabWidth As Integer = 4
         Dim vLabel As String = Nothing
 
 
@@ -303,10 +303,10 @@ Public Class EditingText
             ' Unbalanced closing keywords can push the level below zero; it is clamped here for
             ' non-empty text.
             sCurrent = IIf(sCurrent > 0, sCurrent, 0)
-            ' TabCharacters indents by directionNext (4) spaces per level, not by tab characters.
+            ' TabCharacters indents by tabWidth (4) spaces per level, not by tab characters.
             ' When both flags are set, SpaceCharacters wins because it is assigned last.
             If Me.TabCharacters Then
-                strBefore = Space(sCurrent * directionNext)
+                strBefore = Space(sCurrent * tabWidth)
             End If
 
             If Me.SpaceCharacters Then
@@ -335,7 +335,7 @@ Public Class EditingText
         Else
 
             If Me.TabCharacters Then
-                strBefore = Space(sCurrent * directionNext)
+                strBefore = Space(sCurrent * tabWidth)
             End If
 
             If Me.SpaceCharacters Then
@@ -449,17 +449,17 @@ Public Class EditingText
 
     Private Function FormatTextComponent(vText As String) As String
         FormatTextComponent = Nothing
-        Dim point1 As Integer, point2 As Integer, point3 As Integer
+        Dim point1 As Integer, currentLevel As Integer, nextLevel As Integer
         Dim retVal As String
         Dim signColon As Boolean
         Dim signUnderline As Boolean
         Dim Count As Integer
         Dim myRowsColon As List(Of String)
         Dim commentStart As Integer
-        Dim mText2() As String
+        Dim textLines() As String
         Dim newText As List(Of String)
         Dim Item As String
-        Const directionNext As Integer = 4
+        Const tabWidth As Integer = 4
 
 
         Try
@@ -482,9 +482,9 @@ Public Class EditingText
 
             newText = New List(Of String)
             ' Splits on CRLF only.
-            mText2 = Split(vText, vbCrLf)
+            textLines = Split(vText, vbCrLf)
             newText.Clear()
-            For Each Item In mText2
+            For Each Item In textLines
                 newText.Add(Item)
             Next
 
@@ -528,12 +528,12 @@ Public Class EditingText
                                     retVal &= vRowColon & ":"
                                     signColon = False
                                 Else
-                                    retVal &= CheckTextInKey(vRowColon, point2, point3)
+                                    retVal &= CheckTextInKey(vRowColon, currentLevel, nextLevel)
 
 
                                     ' The next statement's current level starts from this one's
                                     ' next level; this is how indentation carries over rows.
-                                    point2 = point3
+                                    currentLevel = nextLevel
                                 End If
                                 If Count <> myRowsColon.Count Then retVal &= vbCrLf
                                 Count += 1
@@ -550,7 +550,7 @@ Public Class EditingText
                         End If
                     Else
                         ' No segments left after filtering; the level simply carries over.
-                        point2 = point3
+                        currentLevel = nextLevel
                     End If
 
 
@@ -560,11 +560,11 @@ Public Class EditingText
                     If commentStart > 0 And signUnderline = False Then
 
                         If TabCharacters Then
-                            retVal &= Space(point2 * directionNext)
+                            retVal &= Space(currentLevel * tabWidth)
                         End If
 
                         If SpaceCharacters Then
-                            retVal &= Space(point2 * Me.QuantityCharacters)
+                            retVal &= Space(currentLevel * Me.QuantityCharacters)
                         End If
 
                         retVal &= Mid(vRow, commentStart) & vbCrLf
