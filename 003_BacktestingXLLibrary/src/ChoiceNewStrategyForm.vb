@@ -43,8 +43,8 @@ Public Class ChoiceNewStrategyForm
             With StrategyTable.GetEnumerator
                 While .MoveNext
                     Dim item As DictionaryEntry = CType(.Current, DictionaryEntry)
-                    Dim strFormula = item.Value.ToString
-                    Dim strFormatRTF = RichTextBoxColor.MakeRTF(strFormula, RichTextBoxView.Font.GdiCharSet)
+                    Dim strTemplate = item.Value.ToString
+                    Dim strFormatRTF = RichTextBoxColor.MakeRTF(strTemplate, RichTextBoxView.Font.GdiCharSet)
                     ' Combo text and RTF key are the same string, which lets the selection handler
                     ' find the preview.
                     StrategyTableRTF.Add(item.Key.ToString, strFormatRTF)

@@ -100,10 +100,10 @@ Public Class CreateDetailedReportForm
             Dim Find As Boolean = False
 
             'Ссылка на книгу стратегии
-            Dim SimpleBook As Microsoft.Office.Interop.Excel.Workbook = MyExcelProperties.MyExcel.Workbooks(StrategyBookName)
+            Dim StrategyBook As Microsoft.Office.Interop.Excel.Workbook = MyExcelProperties.MyExcel.Workbooks(StrategyBookName)
 
             'поключаем отчеты обратного тестирования.
-            Dim myReferences As Microsoft.Vbe.Interop.References = SimpleBook.VBProject.References
+            Dim myReferences As Microsoft.Vbe.Interop.References = StrategyBook.VBProject.References
             Dim CountReferens As Integer = myReferences.Count
             For IndexReferens As Integer = 1 To CountReferens
 
@@ -128,7 +128,7 @@ Public Class CreateDetailedReportForm
 
             myReferences = Nothing
 
-            SimpleBook = Nothing
+            StrategyBook = Nothing
 
             ResultBool = True
 
@@ -252,11 +252,11 @@ Public Class CreateDetailedReportForm
 
                 'Есть все параметры в строке
 
-                Dim LowBand As Integer = LBound(Result)
+                Dim LowBound As Integer = LBound(Result)
 
-                StrategyWBName = Result(LowBand)
-                StrategyVBComponentName = Result(LowBand + 1)
-                StrategyStrategyCodeName = Result(LowBand + 2)
+                StrategyWBName = Result(LowBound)
+                StrategyVBComponentName = Result(LowBound + 1)
+                StrategyStrategyCodeName = Result(LowBound + 2)
 
             End If
 
@@ -295,11 +295,11 @@ Public Class CreateDetailedReportForm
 
                 'Есть все параметры в строке
 
-                Dim LowBand As Integer = LBound(Result)
+                Dim LowBound As Integer = LBound(Result)
 
-                DataBookWSName = Result(LowBand)
-                DataBookWBName = Result(LowBand + 1)
-                DataBookAddressHeaderDate = Result(LowBand + 2)
+                DataBookWSName = Result(LowBound)
+                DataBookWBName = Result(LowBound + 1)
+                DataBookAddressHeaderDate = Result(LowBound + 2)
 
             End If
 
