@@ -100,10 +100,10 @@ Public Class CreateDetailedReportForm
             Dim Find As Boolean = False
 
             'Ссылка на книгу стратегии
-            Dim SimpleBook As Microsoft.Office.Interop.Excel.Workbook = MyExcelProperties.MyExcel.Workbooks(StrategyBookName)
+            Dim StrategyBook As Microsoft.Office.Interop.Excel.Workbook = MyExcelProperties.MyExcel.Workbooks(StrategyBookName)
 
             'поключаем отчеты обратного тестирования.
-            Dim myReferences As Microsoft.Vbe.Interop.References = SimpleBook.VBProject.References
+            Dim myReferences As Microsoft.Vbe.Interop.References = StrategyBook.VBProject.References
             Dim CountReferens As Integer = myReferences.Count
             For IndexReferens As Integer = 1 To CountReferens
 
@@ -111,7 +111,7 @@ Public Class CreateDetailedReportForm
                 Dim strRefName As String = Nothing
 
                 'Узнаем имя подключаемой ссылки @Libraries@
-                strRefName = myReferences.Item(IndexReferens).Name.ToString
+                strRefName = myReferences.Item(IndexReferens).Name
 
                 ' Если эта ссылка уже подключена к выбраной книги, то выходим из цикла.	
                 If StrComp("BacktestingXLpro", strRefName, CompareMethod.Text) = 0 Then
@@ -128,7 +128,7 @@ Public Class CreateDetailedReportForm
 
             myReferences = Nothing
 
-            SimpleBook = Nothing
+            StrategyBook = Nothing
 
             ResultBool = True
 
@@ -252,11 +252,11 @@ Public Class CreateDetailedReportForm
 
                 'Есть все параметры в строке
 
-                Dim LowBand As Integer = LBound(Result)
+                Dim LowBound As Integer = LBound(Result)
 
-                StrategyWBName = Result(LowBand)
-                StrategyVBComponentName = Result(LowBand + 1)
-                StrategyStrategyCodeName = Result(LowBand + 2)
+                StrategyWBName = Result(LowBound)
+                StrategyVBComponentName = Result(LowBound + 1)
+                StrategyStrategyCodeName = Result(LowBound + 2)
 
             End If
 
@@ -295,11 +295,11 @@ Public Class CreateDetailedReportForm
 
                 'Есть все параметры в строке
 
-                Dim LowBand As Integer = LBound(Result)
+                Dim LowBound As Integer = LBound(Result)
 
-                DataBookWSName = Result(LowBand)
-                DataBookWBName = Result(LowBand + 1)
-                DataBookAddressHeaderDate = Result(LowBand + 2)
+                DataBookWSName = Result(LowBound)
+                DataBookWBName = Result(LowBound + 1)
+                DataBookAddressHeaderDate = Result(LowBound + 2)
 
             End If
 
@@ -323,14 +323,14 @@ Public Class CreateDetailedReportForm
         Try
 
             Dim AddressHeaderDate As String = Nothing
-            Dim DataBookWSHeaderRow As String = Nothing
-            Dim DataBookWSStartDataColumn As String = Nothing
-            Dim DataBookWSStartDataRow As String = Nothing
-            Dim DataBookVBProjectComponentName As String = Nothing
+            Dim AddressHeaderOpen As String = Nothing
+            Dim AddressHeaderHigh As String = Nothing
+            Dim AddressHeaderLow As String = Nothing
+            Dim AddressHeaderClose As String = Nothing
 
-            Dim DataBookName As String = Nothing
-            Dim DataSheetName As String = Nothing
-            Dim DataStartCell As String = Nothing
+            Dim AddressHeaderVolume As String = Nothing
+            Dim AddressHeaderAdjClose As String = Nothing
+            Dim AddressHeaderOpenInt As String = Nothing
 
             Dim CreateRecord As Boolean = Nothing
 
@@ -356,18 +356,18 @@ Public Class CreateDetailedReportForm
                 For Each WB As Microsoft.Office.Interop.Excel.Workbook In MyExcelProperties.MyExcel.Workbooks
 
                     'Имя книги.
-                    WorkBookName = WB.Name.ToString
+                    WorkBookName = WB.Name
 
                     For Each WS As Microsoft.Office.Interop.Excel.Worksheet In WB.Worksheets
 
                         'Присваиваем имя листа
-                        WorkSheetName = WS.Name.ToString
+                        WorkSheetName = WS.Name
 
                         ' A sheet is listed only when this check returns True and yields a header
                         ' address. That address is shown in Column8 and later passed on as the
                         ' data start cell.
-                        If BacktestingXLManager.ObrabotkaWorkBookHeaderSheet(WorkBookName, WorkSheetName, AddressHeaderDate, DataBookWSHeaderRow,
-                              DataBookWSStartDataColumn, DataBookWSStartDataRow, DataBookVBProjectComponentName, DataBookName, DataSheetName, DataStartCell) Then
+                        If BacktestingXLManager.ObrabotkaWorkBookHeaderSheet(WorkBookName, WorkSheetName, AddressHeaderDate, AddressHeaderOpen,
+                              AddressHeaderHigh, AddressHeaderLow, AddressHeaderClose, AddressHeaderVolume, AddressHeaderAdjClose, AddressHeaderOpenInt) Then
                             If Not AddressHeaderDate Is Nothing Then
 
                                 ' A row starts checked only when sheet, workbook and address all
@@ -420,7 +420,7 @@ Public Class CreateDetailedReportForm
                 For Each WB As Microsoft.Office.Interop.Excel.Workbook In MyExcelProperties.MyExcel.Workbooks
 
                     'Имя книги.
-                    WorkBookName = WB.Name.ToString
+                    WorkBookName = WB.Name
 
                     For Each VBComponent As Microsoft.Vbe.Interop.VBComponent In WB.VBProject.VBComponents
 
@@ -434,15 +434,15 @@ Public Class CreateDetailedReportForm
 
                                 Dim ComponentName As String = VBComponent.Name
 
-                                Dim CurrentColumn As Integer = 1
+                                Dim StrategyNumber As Integer = 1
 
                                 ' Tries the fixed code names " Strategy01" through " Strategy99".
                                 ' For example, 7 gives " Strategy07". The leading space means the
                                 ' text must follow a space, as in "Sub Strategy07".
-                                Do While Not CurrentColumn > 99
+                                Do While Not StrategyNumber > 99
 
                                     'Перебираем каждый столбуц.
-                                    Dim StrategyCodeName As String = " Strategy" & Format(CurrentColumn, "00")
+                                    Dim StrategyCodeName As String = " Strategy" & Format(StrategyNumber, "00")
 
                                     ' Plain, case-insensitive, non-whole-word search over every
                                     ' line and columns 1 to 9999 of the module. A hit only shows
@@ -481,7 +481,7 @@ Public Class CreateDetailedReportForm
                                         'Конец проверки 
                                     End If
 
-                                    CurrentColumn += 1
+                                    StrategyNumber += 1
 
                                 Loop
 
@@ -656,9 +656,6 @@ Public Class CreateDetailedReportForm
         Dim ResultFunction As Boolean = False
 
         Try
-            Dim Line As String = Nothing
-            Dim ResultText As String = Nothing
-
             With currentVBComponent.CodeModule
 
                 'Узнаем номер первой строки процедуры.
@@ -818,9 +815,9 @@ Public Class CreateDetailedReportForm
         With DataGridViewStrategy
 
             'Перебираем все строки (Стратегии)
-            For IndexDataGridViewAllDataSeries As Integer = 1 To .Rows.Count
+            For IndexDataGridViewStrategy As Integer = 1 To .Rows.Count
 
-                If .Item("Column4", IndexDataGridViewAllDataSeries - 1).Value = True Then
+                If .Item("Column4", IndexDataGridViewStrategy - 1).Value = True Then
                     StrategyOk = True
                     Exit For
                 End If
