@@ -7,7 +7,7 @@ Imports BacktestingXLLibrary
 Imports Microsoft.Win32
 Imports Xunit
 
-''' <summary>Jobs B1-B3 as the add-in runs them: settings, registration (also from the report's licence gate), update.</summary>
+''' <summary>Settings, registration (also from the report's licence gate) and update, as the add-in runs them.</summary>
 Public Class ManagerTests
 
     ''' <summary>The library's My.Settings, read again from its file (what the next start sees).</summary>

@@ -6,8 +6,9 @@ Imports Xunit
 Imports Excel = Microsoft.Office.Interop.Excel
 
 ''' <summary>
-''' B5 behind the licence gate (CreateDetailedReportForm as RunDetailedReport shows it, Start, the
-''' progress window running the add-in's macros) and B6 (the strategy toolbar in the VBA editor).
+''' The detailed report behind the licence gate (CreateDetailedReportForm as RunDetailedReport
+''' shows it, Start, the progress window running the add-in's macros) and the strategy toolbar in
+''' the VBA editor.
 ''' </summary>
 Public Class ReportTests
 

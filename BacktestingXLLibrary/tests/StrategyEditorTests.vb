@@ -5,7 +5,7 @@ Imports Microsoft.Win32
 Imports Xunit
 Imports Excel = Microsoft.Office.Interop.Excel
 
-''' <summary>Job B4: the strategy editor, from the template chooser to the procedure in the workbook's code.</summary>
+''' <summary>The strategy editor, from the template chooser to the procedure in the workbook's code.</summary>
 Public Class StrategyEditorTests
 
     ''' <summary>The installer's Path value, written under the very key string the library reads.</summary>

@@ -10,7 +10,7 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>Jobs O1-O4 through MainLoader, as a caller starts them, against the stand-in server.</summary>
+''' <summary>Historical prices and dividends (Yahoo, Google, PIFIN) through MainLoader, as a caller starts them, against the stand-in server.</summary>
 Public Class HistoricalJobsTests
 
     Friend Shared ReadOnly Server As WebServer.Server

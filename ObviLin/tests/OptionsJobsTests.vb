@@ -4,7 +4,7 @@ Imports ObviLin.Api.Responses
 Imports WebServer.OptionsRoutes
 Imports Xunit
 
-''' <summary>Jobs O5 and O6 through MainLoader, as a caller starts them, against the stand-in server.</summary>
+''' <summary>CBOE and Yahoo options through MainLoader, as a caller starts them, against the stand-in server.</summary>
 Public Class OptionsJobsTests
 
     ''' <summary>Each expiry with each strike, in the order the stand-in lists them.</summary>

@@ -8,7 +8,7 @@ Imports ObviLin.Api.Responses
 Imports WebServer.RealTimeRoutes
 Imports Xunit
 
-''' <summary>Jobs O7-O11 through MainLoader, as a caller starts them, against the stand-in server.</summary>
+''' <summary>Real-time and snapshot quotes through MainLoader, as a caller starts them, against the stand-in server.</summary>
 Public Class RealTimeJobsTests
 
     ''' <summary>The stand-in server the historical jobs' tests start.</summary>

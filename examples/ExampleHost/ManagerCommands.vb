@@ -1,7 +1,7 @@
 Imports BacktestingXLLibrary
 
 ''' <summary>
-''' settings, registration, update: the add-in's buttons for jobs B1-B3. The host's part is
+''' settings, registration, update: the add-in's buttons for these jobs. The host's part is
 ''' ExcelHost.Start (registry values, stand-in Excel, MyExcel, product); then the manager is called
 ''' as the add-in calls it. The settings dialog is not modal, so the message loop runs until it
 ''' closes. update asks the vendor's server for BacktestingXLPro.version (run it with http_proxy

@@ -2,7 +2,7 @@ Imports ObviLin.Api.Data
 Imports ObviLin.Api.Requests
 Imports ObviLin.Api.Responses
 
-''' <summary>quotes cboe|options &lt;symbol&gt;: prints the option chain a job hands back (O5, O6).</summary>
+''' <summary>quotes cboe|options &lt;symbol&gt;: prints the option chain the job hands back.</summary>
 Module OptionChains
 
     Sub Print(request As IxdeliaRequest)

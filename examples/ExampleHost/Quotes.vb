@@ -45,7 +45,7 @@ Module Quotes
         Console.WriteLine("       ExampleHost quotes realtime|msn|ecn|snapshot|google <symbols…> [interval rounds]")
     End Sub
 
-    ''' <summary>Jobs O1-O4: one request for one symbol and date range, daily rows.</summary>
+    ''' <summary>Historical prices and dividends: one request for one symbol and date range, daily rows.</summary>
     Private Sub Historical(loader As MainLoader, job As String, symbol As String, first As Date, last As Date)
         Select Case job
             Case "historical" : loader.StartLoadYahooHistoricalData(first, last, symbol, "d")

@@ -6,7 +6,7 @@ Imports ObviLin.Api.Requests
 Imports ObviLin.Api.Responses
 
 ''' <summary>
-''' quotes realtime|msn|ecn|snapshot|google &lt;symbols…&gt; [interval rounds]: jobs O7-O11 as a caller
+''' quotes realtime|msn|ecn|snapshot|google &lt;symbols…&gt; [interval rounds]: the jobs as a caller
 ''' runs them. The job starts with the interval (0: one round, no timer); a message loop lets the
 ''' loader's timer run until the rounds are printed, then the job's Abort call ends it.
 ''' </summary>

@@ -1,4 +1,4 @@
-' Stand-in routes for the historical market-data hosts ObviLin asks (jobs O1-O4): Yahoo historical
+' Stand-in routes for the historical market-data hosts ObviLin asks: Yahoo historical
 ' prices and dividends, Google historical prices, PIFIN historical rows. Every answer is computed
 ' from the request: one row a trading day (Monday to Friday) between the dates asked, prices a
 ' fixed function of symbol and date, in the format each ObviLin parser reads.
@@ -9,7 +9,7 @@ Public Module HistoricalRoutes
 
     Private ReadOnly Invariant As CultureInfo = CultureInfo.InvariantCulture
 
-    ''' <summary>The route registered in Server.Routes: O1-O4 by host and query, else Nothing.</summary>
+    ''' <summary>The route registered in Server.Routes: by host and query, else Nothing.</summary>
     Public Function Answer(request As Request) As Response
         Select Case request.Url.Host
             Case "finance.yahoo.com"

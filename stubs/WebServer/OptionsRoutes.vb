@@ -1,4 +1,4 @@
-' Stand-in routes for the option hosts ObviLin asks (jobs O5, O6): the CBOE form post, the Yahoo
+' Stand-in routes for the option hosts ObviLin asks: the CBOE form post, the Yahoo
 ' options page listing the expiry months and the Yahoo options XML for the months asked. Every
 ' answer is computed from the request: the expiries are the next three monthly ones (the Saturday
 ' after the third Friday), five strikes 5 apart around the underlying's last close (HistoricalRoutes),
@@ -14,7 +14,7 @@ Public Module OptionsRoutes
     ''' <summary>The placeholder StringTable.an gives for the hidden name of the CBOE form's symbol field.</summary>
     Public Const CboeSymbolField As String = "Sm197181250"
 
-    ''' <summary>The route registered in Server.Routes: O5 and O6 by host, else Nothing.</summary>
+    ''' <summary>The route registered in Server.Routes: by host, else Nothing.</summary>
     Public Function Answer(request As Request) As Response
         Select Case request.Url.Host
             Case "www.cboe.com"

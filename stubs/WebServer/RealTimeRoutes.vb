@@ -1,4 +1,4 @@
-' Stand-in routes for the real-time and snapshot hosts ObviLin asks (jobs O7-O11): the Yahoo
+' Stand-in routes for the real-time and snapshot hosts ObviLin asks: the Yahoo
 ' real-time CSV, ECN pages and quote pages, the MSN quote tables and the Google snapshot XML.
 ' Every value is computed from the symbol (today's prices of HistoricalRoutes, the quote time is
 ' the time of the answer), in the format each ObviLin parser reads.
@@ -11,7 +11,7 @@ Public Module RealTimeRoutes
 
     Private ReadOnly Invariant As CultureInfo = CultureInfo.InvariantCulture
 
-    ''' <summary>The route registered in Server.Routes: O7-O11 by host and path, else Nothing.</summary>
+    ''' <summary>The route registered in Server.Routes: by host and path, else Nothing.</summary>
     Public Function Answer(request As Request) As Response
         Select Case request.Url.Host & request.Url.AbsolutePath
             Case "real-chart.finance.yahoo.com/q/ql"
@@ -72,7 +72,7 @@ Public Module RealTimeRoutes
         End Property
     End Class
 
-    ''' <summary>O7: one CSV line a symbol in the column order RealTimeQuote.Parse documents.</summary>
+    ''' <summary>Yahoo real-time quotes: one CSV line a symbol in the column order RealTimeQuote.Parse documents.</summary>
     Private Function CsvLine(symbol As String) As String
         Dim q As New Quote(symbol)
         Return String.Join(",", """" & symbol & """", Fmt(q.Last), Signed(q.Change), q.PercentChange,
@@ -81,7 +81,7 @@ Public Module RealTimeRoutes
             Fmt(q.Eps), Fmt(q.PrevClose), """" & q.FullName & """", "NasdaqNM")
     End Function
 
-    ''' <summary>O8: a mnymnyTbl table of 16 cells (name, symbol, time, last, prev close, high, low,
+    ''' <summary>MSN snapshot: a mnymnyTbl table of 16 cells (name, symbol, time, last, prev close, high, low,
     ''' volume, change, % change, 52-week high, 52-week low, market cap, EPS, P/E, shares out).</summary>
     Private Function MsnTable(symbol As String) As String
         Dim q As New Quote(symbol)
@@ -90,7 +90,7 @@ Public Module RealTimeRoutes
                            Fmt(q.YearHigh), Fmt(q.YearLow), q.MarketCap, Fmt(q.Eps), Fmt(q.Pe), (q.Volume * 10).ToString()}.Select(AddressOf Td)) & "</tr></table>"
     End Function
 
-    ''' <summary>O9: the ECN page: the name in quote-header-info, the rows (ice-row label, value) in view-index.</summary>
+    ''' <summary>Yahoo ECN: the ECN page: the name in quote-header-info, the rows (ice-row label, value) in view-index.</summary>
     Private Function EcnPage(symbol As String) As String
         Dim q As New Quote(symbol)
         Dim row = Function(label As String, value As String) "<div><div class=""ice-row"">" & label & "</div>" & value & "</div>"
@@ -104,7 +104,7 @@ Public Module RealTimeRoutes
     End Function
 
     ''' <summary>
-    ''' O10: the quote page. The kind follows the symbol: ^ or $ an index, a =F suffix a commodity,
+    ''' Yahoo snapshot: the quote page. The kind follows the symbol: ^ or $ an index, a =F suffix a commodity,
     ''' an option code (root, yyMMdd, C or P, strike) an option, "currency" in it a currency, five
     ''' letters ending in X a mutual fund, three letters an ETF, else a stock. Each kind has the links
     ''' and row labels its parser reads; a symbol of other characters gives a page without the data tables.
@@ -156,7 +156,7 @@ Public Module RealTimeRoutes
             "<table class=""yfnc_datamodoutline1"">" & left & "</table><table class=""yfnc_datamodoutline2"">" & right & "</table></body></html>"
     End Function
 
-    ''' <summary>O11: the Security answer, each field an element whose Price attribute holds the value;
+    ''' <summary>Google snapshot: the Security answer, each field an element whose Price attribute holds the value;
     ''' the fields whose names are hidden strings go by their placeholders.</summary>
     Private Function GoogleXml(symbol As String) As String
         Dim q As New Quote(symbol)
