@@ -167,7 +167,7 @@ Public Class AutoUpdate
             Dim f As New AutoupdateForm
             If Shown Then
                 With f
-                    .Text = NameProduct & TextLookup.TranslateString(16, " Autoupdate")
+                    .Text = NameProduct & MLString.ml_string(16, " Autoupdate")
                     .CheckBoxAutomatically.Checked = CheckBoxAutomatically
                     .URLHomeDownload = URLHomeDownload
                     .URLHomeNews = URLHomeNews
@@ -175,33 +175,33 @@ Public Class AutoUpdate
                     ' 0.0.0.
                     If CurrentVersion IsNot Nothing And NewVersion IsNot Nothing Then
                         If IsNewVersionNewer() Then
-                            .lblInfo.Text = vbNewLine & TextLookup.TranslateString(17, "New version: ") & NewVersion & _
-                                TextLookup.TranslateString(18, " - a new version is ready for download.") & _
-                                vbNewLine & vbNewLine & TextLookup.TranslateString(19, "Click Download to open the download page") & _
-                                vbNewLine & TextLookup.TranslateString(20, "Click News to see what is new") & _
-                                vbNewLine & vbNewLine & TextLookup.TranslateString(21, "Click Cancel to continue")
+                            .lblInfo.Text = vbNewLine & MLString.ml_string(17, "New version: ") & NewVersion & _
+                                MLString.ml_string(18, " - a new version is ready for download.") & _
+                                vbNewLine & vbNewLine & MLString.ml_string(19, "Click Download to open the download page") & _
+                                vbNewLine & MLString.ml_string(20, "Click News to see what is new") & _
+                                vbNewLine & vbNewLine & MLString.ml_string(21, "Click Cancel to continue")
                             .ButtonDownload.Visible = True
                         Else
-                            .lblInfo.Text = vbNewLine & TextLookup.TranslateString(22, "This version: ") & CurrentVersion & _
-                                TextLookup.TranslateString(23, ". Download the latest version of the Program is NOT necessary.") & _
-                                vbNewLine & vbNewLine & TextLookup.TranslateString(21, "Click Cancel to continue")
+                            .lblInfo.Text = vbNewLine & MLString.ml_string(22, "This version: ") & CurrentVersion & _
+                                MLString.ml_string(23, ". Download the latest version of the Program is NOT necessary.") & _
+                                vbNewLine & vbNewLine & MLString.ml_string(21, "Click Cancel to continue")
                             .ButtonDownload.Visible = False
                         End If
                     Else
                         ' The installed version could not be read, so Download is still offered.
                         If CurrentVersion Is Nothing Then
-                            .lblInfo.Text = vbNewLine & TextLookup.TranslateString(24, "Unable to get information") & _
-                                vbNewLine & TextLookup.TranslateString(25, "Current version: unknown") & _
-                                vbNewLine & vbNewLine & TextLookup.TranslateString(19, "Click Download to open the download page") & _
-                                vbNewLine & TextLookup.TranslateString(20, "Click News to see what is new") & _
-                                vbNewLine & vbNewLine & TextLookup.TranslateString(21, "Click Cancel to continue")
+                            .lblInfo.Text = vbNewLine & MLString.ml_string(24, "Unable to get information") & _
+                                vbNewLine & MLString.ml_string(25, "Current version: unknown") & _
+                                vbNewLine & vbNewLine & MLString.ml_string(19, "Click Download to open the download page") & _
+                                vbNewLine & MLString.ml_string(20, "Click News to see what is new") & _
+                                vbNewLine & vbNewLine & MLString.ml_string(21, "Click Cancel to continue")
                             .ButtonDownload.Visible = True
                         Else
-                            .lblInfo.Text = vbNewLine & TextLookup.TranslateString(26, "Unable to get information from the server") & _
-                                vbNewLine & TextLookup.TranslateString(27, "Verify your network connection or try again later.") & _
-                                vbNewLine & vbNewLine & TextLookup.TranslateString(19, "Click Download to open the download page") & _
-                                vbNewLine & TextLookup.TranslateString(20, "Click News to see what is new") & _
-                                vbNewLine & vbNewLine & TextLookup.TranslateString(21, "Click Cancel to continue")
+                            .lblInfo.Text = vbNewLine & MLString.ml_string(26, "Unable to get information from the server") & _
+                                vbNewLine & MLString.ml_string(27, "Verify your network connection or try again later.") & _
+                                vbNewLine & vbNewLine & MLString.ml_string(19, "Click Download to open the download page") & _
+                                vbNewLine & MLString.ml_string(20, "Click News to see what is new") & _
+                                vbNewLine & vbNewLine & MLString.ml_string(21, "Click Cancel to continue")
                         End If
                     End If
                     .ShowDialog()
@@ -212,15 +212,15 @@ Public Class AutoUpdate
                     If CurrentVersion IsNot Nothing And NewVersion IsNot Nothing Then
                         If IsNewVersionNewer() Then
                             With f
-                                .Text = NameProduct & TextLookup.TranslateString(16, " Autoupdate")
+                                .Text = NameProduct & MLString.ml_string(16, " Autoupdate")
                                 .CheckBoxAutomatically.Checked = CheckBoxAutomatically
                                 .URLHomeDownload = URLHomeDownload
                                 .URLHomeNews = URLHomeNews
-                                .lblInfo.Text = vbNewLine & TextLookup.TranslateString(17, "New version: ") & NewVersion & _
-                                    TextLookup.TranslateString(18, " - a new version is ready for download.") & _
-                                    vbNewLine & vbNewLine & TextLookup.TranslateString(19, "Click Download to open the download page") & _
-                                    vbNewLine & TextLookup.TranslateString(20, "Click News to see what is new") & _
-                                    vbNewLine & vbNewLine & TextLookup.TranslateString(21, "Click Cancel to continue")
+                                .lblInfo.Text = vbNewLine & MLString.ml_string(17, "New version: ") & NewVersion & _
+                                    MLString.ml_string(18, " - a new version is ready for download.") & _
+                                    vbNewLine & vbNewLine & MLString.ml_string(19, "Click Download to open the download page") & _
+                                    vbNewLine & MLString.ml_string(20, "Click News to see what is new") & _
+                                    vbNewLine & vbNewLine & MLString.ml_string(21, "Click Cancel to continue")
                                 .ButtonDownload.Visible = True
                                 .ShowDialog()
                                 CheckBoxAutomatically = .CheckBoxAutomatically.Checked

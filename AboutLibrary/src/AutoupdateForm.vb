@@ -14,13 +14,13 @@ Public Class AutoupdateForm
     ''' the form resources, because this is not called from the constructor.
     ''' </summary>
     Protected Overridable Sub ml_UpdateControls()
-        Text = TextLookup.TranslateString(8, "AutoupdateForm")
-        ButtonDownload.Text = TextLookup.TranslateString(10, "Download")
-        ButtonCancel.Text = TextLookup.TranslateString(11, "Cancel")
-        ButtonNews.Text = TextLookup.TranslateString(14, "News")
-        CheckBoxAutomatically.Text = TextLookup.TranslateString(12, "Automatically check for updates")
-        lblInfo.Text = TextLookup.TranslateString(9, "The version number of products will be displayed after verification")
-        lblNone.Text = TextLookup.TranslateString(13, "Final user license agreement cannot be provided")
+        Text = MLString.ml_string(8, "AutoupdateForm")
+        ButtonDownload.Text = MLString.ml_string(10, "Download")
+        ButtonCancel.Text = MLString.ml_string(11, "Cancel")
+        ButtonNews.Text = MLString.ml_string(14, "News")
+        CheckBoxAutomatically.Text = MLString.ml_string(12, "Automatically check for updates")
+        lblInfo.Text = MLString.ml_string(9, "The version number of products will be displayed after verification")
+        lblNone.Text = MLString.ml_string(13, "Final user license agreement cannot be provided")
     End Sub
 
     ''' <summary>

@@ -2,10 +2,10 @@
 ''' Captions of the update check. The library ships no translation, so each call gets its own
 ''' English text back.
 ''' </summary>
-Public Module TextLookup
+Module MLString
 
-    Public Function TranslateString(id As Integer, text As String) As String
-        Return text
+    Public Function ml_string(StringID As Integer, Optional Text As String = "") As String
+        Return Text
     End Function
 
 End Module
